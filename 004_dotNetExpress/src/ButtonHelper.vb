@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty class with no members.
+''' </summary>
+Public Class ButtonHelper
+
+End Class

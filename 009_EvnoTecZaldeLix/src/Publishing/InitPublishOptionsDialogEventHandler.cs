@@ -1,0 +1,4 @@
+namespace EvnoTec.ZaldeLix.Publishing
+{
+    public delegate void InitPublishOptionsDialogEventHandler(object sender, PublishUIEventArgs e);
+}

@@ -1,0 +1,13 @@
+using System.Windows.Controls;
+using System.Windows;
+
+namespace ZwRibbonControls
+{
+    public class TreeViewItemBase:TreeViewItem
+    {
+        public TreeViewItemBase()
+            : base()
+        {
+        }
+    }
+}

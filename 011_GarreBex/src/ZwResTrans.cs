@@ -1,0 +1,6 @@
+namespace GarreBex
+{
+    public class ZwResTrans
+    {
+    }
+}
