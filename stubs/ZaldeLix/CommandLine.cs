@@ -1,0 +1,78 @@
+// Stand-in for the CAD host's command line, the start of the program: it loads the plug-in assemblies
+// named on its own command line, registers their [CommandMethod]s by global name and runs what is typed.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Reflection;
+
+namespace EvnoTec.ZaldeLix.Runtime
+{
+    public static class CommandLine
+    {
+        private static readonly Dictionary<string, MethodInfo> m_Commands = new Dictionary<string, MethodInfo>(StringComparer.OrdinalIgnoreCase);
+        private static readonly Dictionary<Type, object> m_Instances = new Dictionary<Type, object>();
+
+        public static IEnumerable<string> Commands { get { return m_Commands.Keys; } }
+
+        public static void Load(string path)
+        {
+            Register(Assembly.LoadFrom(Path.GetFullPath(path)));
+        }
+
+        public static void Register(Assembly assembly)
+        {
+            Type[] types;
+            try { types = assembly.GetTypes(); }
+            catch (ReflectionTypeLoadException e) { types = Array.FindAll(e.Types, t => t != null); }
+            foreach (Type type in types)
+                foreach (MethodInfo method in type.GetMethods(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static))
+                    foreach (CommandMethodAttribute attr in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
+                        m_Commands[attr.GlobalName] = method;
+        }
+
+        // Runs one command as if typed at the prompt; false when the name is unknown.
+        public static bool Run(string name)
+        {
+            MethodInfo method;
+            if (!m_Commands.TryGetValue(name.Trim(), out method))
+                return false;
+            object target = null;
+            if (!method.IsStatic && !m_Instances.TryGetValue(method.DeclaringType, out target))
+                m_Instances[method.DeclaringType] = target = Activator.CreateInstance(method.DeclaringType, true);
+            try
+            {
+                method.Invoke(target, null);
+            }
+            catch (TargetInvocationException e)
+            {
+                Console.WriteLine("; error: " + e.InnerException.Message);
+            }
+            return true;
+        }
+
+        // Prompts "Command:" and runs what is read, until QUIT or the end of the input.
+        public static void Loop(TextReader input, TextWriter output)
+        {
+            while (true)
+            {
+                output.Write("Command: ");
+                output.Flush();
+                string line = input.ReadLine();
+                if (line == null || line.Trim().Equals("QUIT", StringComparison.OrdinalIgnoreCase))
+                    break;
+                if (line.Trim().Length == 0)
+                    continue;
+                if (!Run(line))
+                    output.WriteLine("Unknown command \"" + line.Trim().ToUpperInvariant() + "\".");
+            }
+        }
+
+        public static int Main(string[] args)
+        {
+            foreach (string path in args)
+                Load(path);
+            Loop(Console.In, Console.Out);
+            return 0;
+        }
+    }
+}
