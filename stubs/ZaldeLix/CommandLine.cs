@@ -26,8 +26,16 @@ namespace EvnoTec.ZaldeLix.Runtime
             catch (ReflectionTypeLoadException e) { types = Array.FindAll(e.Types, t => t != null); }
             foreach (Type type in types)
                 foreach (MethodInfo method in type.GetMethods(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static))
-                    foreach (CommandMethodAttribute attr in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
+                {
+                    // A method whose signature names a library this runtime lacks (e.g. WPF under
+                    // Mono) cannot be a command; its attributes cannot even be read.
+                    object[] attrs;
+                    try { attrs = method.GetCustomAttributes(typeof(CommandMethodAttribute), false); }
+                    catch (FileNotFoundException) { continue; }
+                    catch (TypeLoadException) { continue; }
+                    foreach (CommandMethodAttribute attr in attrs)
                         m_Commands[attr.GlobalName] = method;
+                }
         }
 
         // Runs one command as if typed at the prompt; false when the name is unknown.
@@ -46,6 +54,10 @@ namespace EvnoTec.ZaldeLix.Runtime
             catch (TargetInvocationException e)
             {
                 Console.WriteLine("; error: " + e.InnerException.Message);
+            }
+            catch (FileNotFoundException e)
+            {
+                Console.WriteLine("; error: " + e.Message);
             }
             return true;
         }

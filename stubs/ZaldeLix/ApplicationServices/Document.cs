@@ -191,6 +191,14 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             return Add(new Database(true, false), "Drawing" + (++m_untitled) + ".dwg");
         }
 
+        // Opens a drawing file as a new active document.
+        public Document Open(string fileName)
+        {
+            Database db = new Database(false, false);
+            db.ReadDwgFile(fileName, System.IO.FileShare.ReadWrite, false, "");
+            return Add(db, db.Filename);
+        }
+
         private Document Add(Database db, string name)
         {
             Document doc = new Document(db, name);

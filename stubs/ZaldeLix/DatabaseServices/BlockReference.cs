@@ -81,6 +81,11 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         internal IEnumerable<Entity> BlockEntities()
         {
             BlockTableRecord btr = Block();
+            if (btr != null && btr.IsFromExternalReference)
+            {
+                Database xdb = btr.XrefDatabase();
+                btr = xdb == null ? null : xdb.Find(xdb.TableRecord(xdb.BlockTableId, DatabaseServices.BlockTableRecord.ModelSpace).Value) as BlockTableRecord;
+            }
             if (btr == null)
                 yield break;
             foreach (ObjectId id in btr)

@@ -69,6 +69,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             Database db = Database;
             if (db == null)
                 throw new Runtime.Exception(Runtime.ErrorStatus.NullObjectId);
+            key = AnonymousKey(key);
             ObjectId id = value.ObjectId.IsNull ? db.AddObject(value, m_id) : value.ObjectId;
             int i = IndexOf(key);
             if (i >= 0)

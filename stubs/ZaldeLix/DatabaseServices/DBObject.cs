@@ -6,7 +6,7 @@ using System.Reflection;
 
 namespace EvnoTec.ZaldeLix.DatabaseServices
 {
-    public partial class DBObject : Runtime.RXObject, IDisposable
+    public partial class DBObject : GraphicsInterface.Drawable, IDisposable
     {
         internal ObjectId m_id;
         internal ObjectId m_ownerId;
