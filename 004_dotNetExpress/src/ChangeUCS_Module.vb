@@ -30,8 +30,8 @@ Module ChangeUCS_Module
         Dim acNewUCSMatrix3d As Matrix3d
         Dim acNewUCSOrigin As Point3d = acDoc.Ucsorg
         ' The Z components of the axes are dropped, so both new axes lie in the XY plane.
-        Dim acNewUCSXAxis As Vector3d = New Vector3d(x * Math.Cos(RotationAng) + y * Math.Sin(RotationAng), x * Math.Sin(RotationAng) + y * Math.Cos(RotationAng), 0)
-        Dim acNewUCSYAxis As Vector3d = New Vector3d(-(z * Math.Cos(RotationAng) + t * Math.Sin(RotationAng)), -z * Math.Sin(RotationAng) + t * Math.Cos(RotationAng), 0)
+        Dim acNewUCSXAxis As Vector3d = New Vector3d(x * Math.Cos(RotationAng) - y * Math.Sin(RotationAng), x * Math.Sin(RotationAng) + y * Math.Cos(RotationAng), 0)
+        Dim acNewUCSYAxis As Vector3d = New Vector3d(z * Math.Cos(RotationAng) - t * Math.Sin(RotationAng), z * Math.Sin(RotationAng) + t * Math.Cos(RotationAng), 0)
         ' Z comes from the cross product of X and Y, so it follows their order.
         Dim acNewUCSZAxis As Vector3d = acNewUCSXAxis.CrossProduct(acNewUCSYAxis)
 

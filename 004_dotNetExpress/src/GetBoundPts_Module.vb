@@ -27,7 +27,7 @@ Module GetBoundPts_Module
             '如果为弧
             If type = SegmentType.Arc Then
                 Dim arc As CircularArc2d = HatchBoundEnt.GetArcSegment2dAt(ix)
-                Dim arcLen As Double = arc.EndAngle * arc.Radius * Math.PI
+                Dim arcLen As Double = (arc.EndAngle - arc.StartAngle) * arc.Radius
 
                 Dim startPt As Point3d
                 Dim endPt As Point3d
