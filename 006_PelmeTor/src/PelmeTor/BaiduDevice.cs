@@ -20,6 +20,13 @@ namespace PelmeTor
         private static readonly ILog Log = LogManager.GetLogger(typeof(BaiduDevice));
         private string m_cursor;
         public DeviceConfigContract m_proxy;
+
+        public BaiduDevice(string id, string name, string path, string desc,
+            string[] exts, bool bIgnore, bool bTopDirOnly, bool bCanWrite, bool bSyncDelete,
+            string appTokenFilePath, string userTokenFilePath) :
+            base(id, name, path, desc, exts, bIgnore, bTopDirOnly, bCanWrite, bSyncDelete, appTokenFilePath, userTokenFilePath)
+        {
+        }
         
         private DeltaPage GetDeltaPage(JsonObject jsonResult)
         {

@@ -48,6 +48,18 @@ namespace PelmeTor
 
         public static readonly string s_sKeyword = "wd";
 
+        /// <summary>
+        /// Base URL (http allowed) that takes the place of the Baidu hosts in every service address;
+        /// empty: the addresses stay as written. Read from the appSettings key "BaiduServiceBaseUrl".
+        /// </summary>
+        public static string s_sServiceBaseUrl = System.Configuration.ConfigurationManager.AppSettings["BaiduServiceBaseUrl"];
+
+        public static string GetServiceUrl(string url)
+        {
+            if (string.IsNullOrEmpty(s_sServiceBaseUrl)) return url;
+            return new Uri(new Uri(s_sServiceBaseUrl), new Uri(url).PathAndQuery).ToString();
+        }
+
         public static DateTime GetDateTime(int second)
         {
             DateTime baseTime = new DateTime(1970, 1, 1) + new TimeSpan(0, 0, second);

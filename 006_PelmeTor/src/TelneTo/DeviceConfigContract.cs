@@ -315,7 +315,7 @@ namespace TelneTo
                     return false;
                 try{
                     WebBrowser browser = new WebBrowser();
-                    browser .Navigate(s_logoffUrl);
+                    browser .Navigate(PelmeTor.BaiduUtility.GetServiceUrl(s_logoffUrl));
                 }
                 catch(Exception ee){Log.Error(ee);}
 

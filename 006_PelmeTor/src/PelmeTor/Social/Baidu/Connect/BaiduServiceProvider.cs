@@ -16,7 +16,7 @@ namespace PelmeTor.Social.Baidu.Connect
         
         /// <summary>   Construct a Generic Baidu Service Provider. </summary>
         public BaiduServiceProvider(string clientId, string clientSecret,IRefreshTokenHandler handler)
-            : base(new OAuth2Template(clientId, clientSecret, "https://openapi.baidu.com/oauth/2.0/authorize", "https://openapi.baidu.com/oauth/2.0/token"))
+            : base(new OAuth2Template(clientId, clientSecret, BaiduUtility.GetServiceUrl("https://openapi.baidu.com/oauth/2.0/authorize"), BaiduUtility.GetServiceUrl("https://openapi.baidu.com/oauth/2.0/token")))
         {
             _handler = handler;
             Api = null;

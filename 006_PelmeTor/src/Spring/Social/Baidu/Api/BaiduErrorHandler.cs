@@ -12,10 +12,6 @@ namespace Spring.Social.Baidu.Api
     {
         public override void HandleError(Uri requestUri, HttpMethod requestMethod, IClientHttpResponse response)
         {
-            if (response.StatusCode == System.Net.HttpStatusCode.NotFound) 
-            {
-                return;
-            }
             base.HandleError(requestUri, requestMethod, response);
         }
     }

@@ -18,7 +18,7 @@ namespace PelmeTor.Social.Baidu.Api.Impl
 
     using Ralbezo.DeviceUtility;
 
-    public class BaiduTemplate : AbstractOAuth2ApiBinding, IBaidu
+    public class BaiduTemplate : AbstractOAuth2ApiBinding, IBaidu, IFiles, IUserProfile
     {
         private static readonly ILog Log = LogManager.GetLogger(typeof(BaiduDevice));
 
@@ -59,7 +59,7 @@ namespace PelmeTor.Social.Baidu.Api.Impl
 
         public Task<JsonObject> GetUserInfo()
         {
-            return this.RestTemplate.GetForObjectAsync<JsonObject>(new Uri("https://openapi.baidu.com/rest/2.0/passport/users/getLoggedInUser?access_token=" + AccessToken));
+            return this.RestTemplate.GetForObjectAsync<JsonObject>(new Uri(BaiduUtility.GetServiceUrl("https://openapi.baidu.com/rest/2.0/passport/users/getLoggedInUser?access_token=" + AccessToken)));
         }
         #endregion
 
@@ -411,7 +411,7 @@ namespace PelmeTor.Social.Baidu.Api.Impl
 
             sb.Remove(sb.Length - 1, 1);
 
-            return new Uri(GetBaseAddress(opType), sb.ToString());
+            return new Uri(new Uri(BaiduUtility.GetServiceUrl(GetBaseAddress(opType).ToString())), sb.ToString());
         }
 
         private string BuildJsonPath(string[] path)
