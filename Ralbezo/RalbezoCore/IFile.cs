@@ -25,9 +25,5 @@ namespace RalbezoCore
 
         /// <summary>Ends the read or write begun by OpenForRead / OpenForWrite (a write is stored here).</summary>
         void Close();
-
-        IFile Create();
-
-        bool Delete();
     }
 }

@@ -10,10 +10,6 @@ namespace RalbezoCore
 
         char PathSeparator { get; }
 
-        bool IsConnected { get; }
-
-        bool CanRead { get; }
-
         bool CanWrite { get; }
 
         /// <summary>Receives the change events the device raises on Pulse.</summary>
@@ -36,8 +32,6 @@ namespace RalbezoCore
         bool HasFile(string path);
 
         void DeleteFile(string path);
-
-        void DeleteFile(IFile file);
 
         void DeleteDirectory(string path);
     }

@@ -1,4 +1,4 @@
-// Stand-in service runner: serves the Baidu stand-in from a folder until Enter is pressed.
+// Stand-in service runner: serves the Baidu stand-in from a folder until the process is stopped.
 using System;
 
 namespace CloudServers
@@ -17,7 +17,7 @@ namespace CloudServers
             {
                 Console.WriteLine("Baidu stand-in at " + service.BaseUrl);
                 Console.WriteLine("refresh token: " + service.IssueRefreshToken());
-                Console.ReadLine();
+                System.Threading.Thread.Sleep(System.Threading.Timeout.Infinite);
             }
             return 0;
         }

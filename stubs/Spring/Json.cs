@@ -201,11 +201,6 @@ namespace Spring.Json
             m_deserializers[type] = deserializer;
         }
 
-        public T Deserialize<T>(JsonValue value)
-        {
-            return (T)Deserialize(typeof(T), value);
-        }
-
         internal bool CanDeserialize(Type type)
         {
             return m_deserializers.ContainsKey(type) || typeof(JsonValue).IsAssignableFrom(type);

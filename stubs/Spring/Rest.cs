@@ -23,13 +23,7 @@ namespace Spring.Rest.Client
         public HttpResponseException(Uri requestUri, HttpMethod requestMethod, HttpStatusCode statusCode, string statusDescription, string body)
             : base(string.Format("{0} request for '{1}' resulted in {2:D} - {3}: {4}", requestMethod, requestUri, statusCode, statusDescription, body))
         {
-            StatusCode = statusCode;
-            Body = body;
         }
-
-        public HttpStatusCode StatusCode { get; private set; }
-
-        public string Body { get; private set; }
     }
 
     public class HttpClientErrorException : HttpResponseException
