@@ -47,17 +47,28 @@ namespace EvnoTec.ZaldeLix.Runtime
             object target = null;
             if (!method.IsStatic && !m_Instances.TryGetValue(method.DeclaringType, out target))
                 m_Instances[method.DeclaringType] = target = Activator.CreateInstance(method.DeclaringType, true);
+            // The active document hears the command start and end.
+            ApplicationServices.Document doc = ApplicationServices.Application.DocumentManager.MdiActiveDocument;
+            string commandName = name.Trim();
+            if (doc != null)
+                doc.OnCommandWillStart(commandName);
             try
             {
                 method.Invoke(target, null);
+                if (doc != null)
+                    doc.OnCommandEnded(commandName);
             }
             catch (TargetInvocationException e)
             {
                 Console.WriteLine("; error: " + e.InnerException.Message);
+                if (doc != null)
+                    doc.OnCommandFailed(commandName);
             }
             catch (FileNotFoundException e)
             {
                 Console.WriteLine("; error: " + e.Message);
+                if (doc != null)
+                    doc.OnCommandFailed(commandName);
             }
             return true;
         }

@@ -140,10 +140,9 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
         }
 
         // Called by the command line around each command it runs.
-        public void OnCommandWillStart(string name) { Raise(CommandWillStart, name); }
-        public void OnCommandEnded(string name) { Raise(CommandEnded, name); }
-        public void OnCommandCancelled(string name) { Raise(CommandCancelled, name); }
-        public void OnCommandFailed(string name) { Raise(CommandFailed, name); }
+        internal void OnCommandWillStart(string name) { Raise(CommandWillStart, name); }
+        internal void OnCommandEnded(string name) { Raise(CommandEnded, name); }
+        internal void OnCommandFailed(string name) { Raise(CommandFailed, name); }
 
         private void Raise(CommandEventHandler h, string name)
         {

@@ -92,6 +92,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             copy.m_ownerId = ObjectId.Null;
             copy.m_erased = false;
             copy.m_openedForWrite = false;
+            copy.m_extensionDictionary = ObjectId.Null;
             return copy;
         }
 
