@@ -1,0 +1,159 @@
+using System.Collections.Generic;
+
+namespace ZwRibbonBase
+{
+    /// <summary>
+    /// Receiver of the message bus.
+    /// </summary>
+    public interface IZwWpfMsg
+    {
+        void SendMessage(object sender, object oTarget, MsgType nId, object wParam, object lParam);
+        void PostMessage(object sender, object oTarget, MsgType nId, object wParam, object lParam);
+        void OnMessage(MsgType nId, object wParam, object lParam);
+    }
+
+    /// <summary>
+    /// A node of the customisation tree.
+    /// </summary>
+    public interface INode
+    {
+        void SetData(object data);
+        object GetData();
+        List<INode> GetSubNode();
+        INode ParentNode();
+        void Add(INode pChild);
+        void ReMove(INode pChild);
+        void Insert(INode pChild, INode pPreChild);
+        int IndexOf(INode pNode);
+        INode RootNode();
+        List<INode> GetNodePath();
+        void SetEntityNode(object zwNode);
+        object GetEntityNode();
+    }
+
+    public interface IClone
+    {
+        INode Clone();
+    }
+
+    public interface IZwFile
+    {
+        bool Load(string sFile);
+        bool Save(string sFile);
+    }
+
+    public interface IMnuFile : IZwFile
+    {
+    }
+
+    /// <summary>
+    /// A customisation (CUI) file.
+    /// </summary>
+    public interface ICUIFile
+    {
+        bool Load(string sFileName);
+        bool Save(string sFileName);
+    }
+
+    public interface ICUIMenuFile
+    {
+        IMnuFile ChangeToMnuFile();
+    }
+
+    public interface IZip
+    {
+        bool Compress(string sTartgetPath, string sCompressName);
+        bool UnCompress(string sSource, string sTartgetPath);
+    }
+
+    public interface ICUIWorkSpace
+    {
+        bool IsCurrent();
+        void SetCurrent();
+        bool IsRibbonWorkspace();
+    }
+
+    /// <summary>
+    /// The set of loaded CUI files and their workspaces.
+    /// </summary>
+    public interface ICUIMainTree
+    {
+        ICUIFile MainCuiFile { get; set; }
+        List<ICUIWorkSpace> GetWS();
+        List<ICUIWorkSpace> GetWS(ICUIFile pFile);
+        List<ZwWorkSpaceConfig> GetWSConfig();
+        List<ZwWorkSpaceConfig> GetWSConfig(ICUIFile pFile);
+        ICUIWorkSpace GetCurrentWS();
+        INode GetTreeNode(ICUIWorkSpace pWS);
+        void ReLoadAllFile();
+    }
+
+    public delegate void DGUpdateData(object data);
+
+    /// <summary>
+    /// A ribbon element: its CUI data, its control type and its command.
+    /// </summary>
+    public interface IWPFElement
+    {
+        object GetParant();
+        EnumControlType GetControlType();
+        void SetControlType(EnumControlType eType);
+        ICommand GetCommand();
+        void SetCommand(ICommand cmd);
+        void SetUPDelegate(DGUpdateData funData);
+        void RefreshData();
+        void SetData(object pData);
+        object GetData();
+    }
+
+    public interface IRibbonMenu : IWPFElement
+    {
+    }
+
+    /// <summary>
+    /// A ribbon command: a macro with its name, images and help string.
+    /// </summary>
+    public interface ICommand
+    {
+        void Execute();
+        string GetCommandID();
+        void SetCommandID(string sID);
+        string GetCommandName();
+        void SetCommandName(string sName);
+        void SetCommandText(string sText);
+        void SetCommandParameter(object pParameter);
+        string GetCommandImage(EnumImageSize eSize);
+        void SetCommandImage(string sImage, EnumImageSize eSize);
+        string GetHelpString();
+        void SetHelpString(string sHelp);
+    }
+
+    public interface ITriggerSet
+    {
+    }
+
+    public interface IDataTriggerSet : ITriggerSet
+    {
+    }
+
+    public interface IDataProvider
+    {
+        void AddTriggerSet(ITriggerSet pSet);
+    }
+
+    public interface ITrigger
+    {
+        void Trigger();
+    }
+
+    public interface ITriggerEdit
+    {
+        void AddElement(IWPFElement pElement);
+        void RemoveElement(IWPFElement pElement);
+        void Clear();
+    }
+
+    public interface IDataTrigger : ITrigger
+    {
+    }
+}

@@ -1,0 +1,188 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using EvnoTec.ZaldeLix.Runtime;
+
+namespace ZwRibbonControlsLibrary
+{
+    /// <summary>
+    /// A ribbon command: a menu macro (e.g. "^C^C_line") with its name, images and help string.
+    /// Execute types the macro at the host's command line.
+    /// </summary>
+    public class ZwCommand : ZwRibbonBase.ICommand
+    {
+        private string m_sID = string.Empty;
+        private string m_sName = string.Empty;
+        private string m_sText = string.Empty;
+        private string m_sHelp = string.Empty;
+        private string m_sSmallImage = string.Empty;
+        private string m_sLargeImage = string.Empty;
+        private object m_pParameter;
+
+        public void Execute()
+        {
+            RunMacro(m_sText);
+        }
+
+        public string GetCommandID()
+        {
+            return m_sID;
+        }
+
+        public void SetCommandID(string sID)
+        {
+            m_sID = sID;
+        }
+
+        public string GetCommandName()
+        {
+            return m_sName;
+        }
+
+        public void SetCommandName(string sName)
+        {
+            m_sName = sName;
+        }
+
+        public void SetCommandText(string sText)
+        {
+            m_sText = sText;
+        }
+
+        public void SetCommandParameter(object pParameter)
+        {
+            m_pParameter = pParameter;
+        }
+
+        public string GetCommandImage(ZwRibbonBase.EnumImageSize eSize)
+        {
+            return eSize == ZwRibbonBase.EnumImageSize.large ? m_sLargeImage : m_sSmallImage;
+        }
+
+        public void SetCommandImage(string sImage, ZwRibbonBase.EnumImageSize eSize)
+        {
+            if (eSize == ZwRibbonBase.EnumImageSize.large)
+                m_sLargeImage = sImage;
+            else
+                m_sSmallImage = sImage;
+        }
+
+        public string GetHelpString()
+        {
+            return m_sHelp;
+        }
+
+        public void SetHelpString(string sHelp)
+        {
+            m_sHelp = sHelp;
+        }
+
+        /// <summary>
+        /// Types a menu macro at the host's command line: "^C" cancels and starts a new command, a blank
+        /// or ';' is Enter. The first word of each command is its name ('_' '.' prefixes dropped), the
+        /// words after it answer its prompts.
+        /// </summary>
+        internal static void RunMacro(string sMacro)
+        {
+            if (string.IsNullOrEmpty(sMacro))
+                return;
+            foreach (string sPart in sMacro.Split(new string[] { "^C", "^c" }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                string[] words = sPart.Split(new char[] { ' ', ';' });
+                List<string> input = new List<string>(words);
+                while (input.Count > 0 && input[0].Length == 0)
+                    input.RemoveAt(0);
+                if (input.Count == 0)
+                    continue;
+                string sName = input[0].TrimStart('_', '.', '\'');
+                input.RemoveAt(0);
+                if (input.Count > 0 && input[input.Count - 1].Length == 0)
+                    input.RemoveAt(input.Count - 1);
+
+                TextReader oldIn = Console.In;
+                Console.SetIn(new MacroReader(input, oldIn));
+                try
+                {
+                    if (!CommandLine.Run(sName))
+                        Console.WriteLine("Unknown command \"" + sName.ToUpperInvariant() + "\".");
+                }
+                finally
+                {
+                    Console.SetIn(oldIn);
+                }
+            }
+        }
+
+        // The answers typed by the macro, then what the user types.
+        private class MacroReader : TextReader
+        {
+            private readonly StringReader m_Macro;
+            private readonly TextReader m_Next;
+
+            public MacroReader(List<string> lines, TextReader next)
+            {
+                m_Macro = new StringReader(lines.Count == 0 ? string.Empty : string.Join("\n", lines.ToArray()) + "\n");
+                m_Next = next;
+            }
+
+            public override string ReadLine()
+            {
+                return m_Macro.Peek() >= 0 ? m_Macro.ReadLine() : m_Next.ReadLine();
+            }
+
+            public override int Peek()
+            {
+                return m_Macro.Peek() >= 0 ? m_Macro.Peek() : m_Next.Peek();
+            }
+
+            public override int Read()
+            {
+                return m_Macro.Peek() >= 0 ? m_Macro.Read() : m_Next.Read();
+            }
+        }
+    }
+
+    /// <summary>
+    /// A split button that keeps the button style of its CUI element (for the sysvar split buttons).
+    /// </summary>
+    public class ZwRibbonSplitButton : EvnoTec.Controls.ZwRibbon.RibbonSplitButton
+    {
+        public string ButtonStyle { get; set; }
+    }
+}
+
+namespace ZwRibbonEventDispatcher
+{
+    /// <summary>
+    /// The command of a ribbon menu item: clicking it flips IsChecked and runs CommandText at the host's
+    /// command line, or, with no text, sends CommandID on the ribbon's message bus.
+    /// </summary>
+    public class ZwCommandRibbonMenuItem : System.Windows.Input.ICommand
+    {
+        public string CommandText { get; set; }
+        public string CommandName { get; set; }
+        public int CommandID { get; set; }
+        public bool IsChecked { get; set; }
+
+        public event EventHandler CanExecuteChanged;
+
+        public static ZwCommandRibbonMenuItem CreateCommand()
+        {
+            return new ZwCommandRibbonMenuItem();
+        }
+
+        public bool CanExecute(object parameter)
+        {
+            return true;
+        }
+
+        public void Execute(object parameter)
+        {
+            IsChecked = !IsChecked;
+            if (!string.IsNullOrEmpty(CommandText))
+                ZwRibbonControlsLibrary.ZwCommand.RunMacro(CommandText);
+            else
+                ZwRibbonBase.ZwWpfHelp.m_MsgCenter.SendMessage(this, null, (ZwRibbonBase.MsgType)CommandID, IsChecked, parameter);
+        }
+    }
+}
