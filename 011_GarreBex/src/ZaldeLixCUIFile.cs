@@ -6,7 +6,6 @@ using System.Windows.Media.Imaging;
 using System.Windows.Interop;
 using System.Windows;
 using ZwRibbonBase;
-using ZwRibbonControlsLibrary.Controls;
 
 namespace GarreBex
 {

@@ -309,7 +309,7 @@ namespace GarreBex
             }
             foreach (ZwWorkSpaceInfo info in m_WorkSpaceInfo)
             {
-                if (string.Compare(info.DefaultWorkspace, "true", true) == 0)
+                if (ws == null && string.Compare(info.DefaultWorkspace, "true", true) == 0)
                 {
                     ZwCUIWorkSpace ZwWs = new ZwCUIWorkSpace(info);
                     ZwWs.SetCurrent();

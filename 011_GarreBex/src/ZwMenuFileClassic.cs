@@ -190,13 +190,13 @@ namespace GarreBex
             }
             else if (sName.ToUpper().Contains("ACCELERATORS"))
             {
-                m_stackMenu.Pop();
+                if (m_stackMenu.Count > 0) m_stackMenu.Pop();
                 m_menuType = EnumMenuType.EnumAccelerator;
             }
             else if (sName.ToUpper().Contains("HELPSTRINGS"))
             {
                 m_menuType = EnumMenuType.EnumHelpString;
-                m_stackMenu.Pop();
+                if (m_stackMenu.Count > 0) m_stackMenu.Pop();
             }
             else if (sName.ToUpper().Contains("TABLET"))
             {
@@ -830,7 +830,7 @@ namespace GarreBex
 
             int ind = sName.IndexOf("\\t");
 
-            return sName.Substring(0, ind - 1);
+            return sName.Substring(0, ind);
         }
 
         /// <summary>

@@ -1,0 +1,100 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using GarreBex;
+using Xunit;
+using ZwRibbonBase;
+
+namespace GarreBex.Tests
+{
+    // The customisation tree and the workspaces over Data/Sample.cuix (+ Data/Express.cuix as partial and enterprise file).
+    public class TreeAndWorkspaceTests
+    {
+        private static T Child<T>(INode node) where T : INode
+        {
+            return node.GetSubNode().OfType<T>().First();
+        }
+
+        [Fact]
+        public void TreeEditsKeepTheModelInStep()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "TreeSample")));
+            ZwRootNode root = new ZwRootNode(file);
+            ZwRibbonNode ribbon = Child<ZwRibbonNode>(root);
+            ZwTabRootNode tabRoot = Child<ZwTabRootNode>(ribbon);
+            ZwGroupRootNode panelRoot = Child<ZwGroupRootNode>(ribbon);
+            ZwRibbonTabNode home = (ZwRibbonTabNode)tabRoot.GetSubNode()[0];
+            ZwRibbonTabNode tableCell = (ZwRibbonTabNode)tabRoot.GetSubNode()[1];
+            Assert.Equal(new[] { "Draw", "Modify" }, home.GetSubNode().Select(n => n.GetData().ToString()));
+
+            // a panel taken off a tab leaves the tab's panel references
+            home.ReMove(home.GetSubNode()[0]);
+            Assert.Equal(new[] { "PNL_MODIFY" }, ((ZwRibbonTabSource)home.GetData()).pPanels.Select(p => p.PanelId));
+
+            // a tab removed leaves the file and every workspace; inserted again it comes back in place
+            tabRoot.ReMove(home);
+            Assert.Equal(new[] { "RibbonConTab_TableCell" }, file.m_Tabs.Select(t => t.UID));
+            Assert.Empty(file.m_WorkSpaceInfo[0].ribbon.lstTab);
+            tabRoot.Insert(home, tableCell);
+            Assert.Equal(new[] { "TAB_HOME", "RibbonConTab_TableCell" }, file.m_Tabs.Select(t => t.UID));
+            Assert.Same(home, tabRoot.GetSubNode()[0]);
+
+            // a cloned panel is a copy of its own: renaming it leaves the original
+            ZwRibbonGroupNode draw = (ZwRibbonGroupNode)panelRoot.GetSubNode()[0];
+            INode copy = draw.Clone();
+            ZwRibbonPanelSource copied = (ZwRibbonPanelSource)copy.GetData();
+            ZwRibbonPanelSource original = (ZwRibbonPanelSource)draw.GetData();
+            Assert.Equal("Copy of Draw", copied.Name.sText);
+            Assert.Equal("Draw", original.Name.sText);
+            Assert.NotSame(original.Row1.SubElements[0], copied.Row1.SubElements[0]);
+            Assert.Same(panelRoot, copy.ParentNode());
+
+            // a panel removed from the panel list leaves the file
+            panelRoot.ReMove(draw);
+            Assert.Equal(new[] { "PNL_MODIFY" }, file.m_Panels.Select(p => p.UID));
+        }
+
+        [Fact]
+        public void CurrentWorkspaceOfAFileIsItsMyWorkspace()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "WSSample")));
+
+            Assert.Equal("Classic", file.GetCurrentWS().Name.sText);
+
+            ZwCUIWorkSpace drafting = new ZwCUIWorkSpace(file.m_WorkSpaceInfo[0]);
+            drafting.SetCurrent();
+            Assert.True(drafting.IsCurrent());
+            Assert.Equal(new[] { true, false }, file.m_WorkSpaceConfig.Select(c => c.bMyWorkspace));
+            Assert.Equal("Drafting", file.GetCurrentWS().Name.sText);
+        }
+
+        [Fact]
+        public void MainTreeHoldsMainPartialAndEnterpriseFiles()
+        {
+            string main = CuiFileTests.CopySample("Sample.cuix", "MainTreeSample");
+            ZwCUIMainTree tree = new ZwCUIMainTree();
+            Assert.True(tree.AddCUIFile(main));
+            Assert.True(tree.AddPartFile(CuiFileTests.CopySample("Express.cuix", "PartExpress")));
+            Assert.True(tree.AddEnterpriseFile(CuiFileTests.CopySample("Express.cuix", "EnterpriseExpress")));
+
+            Assert.Equal(3, tree.CUIFiles.Count);
+            Assert.Equal(new[] { "PartExpress" }, tree.PartCUIFiles.Select(f => f.Key.ToString()));
+            Assert.Equal("EnterpriseExpress", tree.EnterpriseCuiFile.ToString());
+            Assert.Equal(new[] { "Drafting", "Classic" }, tree.GetWS().Select(w => w.ToString()));
+            Assert.Equal(new[] { "Express" }, tree.GetWS(tree.EnterpriseCuiFile).Select(w => w.ToString()));
+            Assert.Equal(new[] { "Drafting", "Classic" }, tree.GetWSConfig().Select(c => c.ToString()));
+            Assert.Equal("Classic", tree.GetCurrentWS().ToString());
+
+            // switching the workspace makes it current and saves every loaded file
+            foreach (ICUIWorkSpace ws in tree.GetWS())
+                tree.GetTreeNode(ws);
+            tree.SetCurrentWS("WS_0001");
+            Assert.Equal("Drafting", tree.GetCurrentWS().ToString());
+            ZaldeLixCUIFile reloaded = new ZaldeLixCUIFile();
+            Assert.True(reloaded.Load(main));
+            Assert.Equal(new[] { true, false }, reloaded.m_WorkSpaceConfig.Select(c => c.bMyWorkspace));
+        }
+    }
+}
