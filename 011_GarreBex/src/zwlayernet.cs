@@ -518,7 +518,7 @@ namespace GarreBex
 
                             if (layerTableRecord.IsFrozen || layerTableRecord.IsOff)
                             {
-                                AcadDoc.Editor.SetImpliedSelection(null);
+                                AcadDoc.Editor.SetImpliedSelection(new ObjectId[0]);
 
                                 //这部分消息是选择对象层被冻结关闭锁定,请进行解冻等操作以选中该图层下的实体
                                 string strLyr1752Msg = ZwWpfHelp.m_ResCenter.GetResource("ID_RB3822", EnumResourceType.strRBMngString).ToString();
@@ -691,7 +691,7 @@ namespace GarreBex
 
                         if (layerTableRecord.IsFrozen || layerTableRecord.IsOff)
                         {
-                            AcadDoc.Editor.SetImpliedSelection(null);
+                            AcadDoc.Editor.SetImpliedSelection(new ObjectId[0]);
                         }
 
                         if (bNeedRefrenshLayerState)
