@@ -79,8 +79,8 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
         // True while a command runs in the active document.
         public static bool GetCommandStatus() { return Active().Running > 0; }
 
-        // The stand-in host runs at its command line, not in the ribbon interface.
-        public static bool IsRibbonApp() { return false; }
+        // Whether the host shows its ribbon interface (RIBBONSTATE).
+        public static bool IsRibbonApp() { return Convert.ToInt32(Application.GetSystemVariable("RIBBONSTATE")) != 0; }
 
         public static bool IsUndoAvailable() { return Active().Undo.Count > 0; }
 
@@ -179,6 +179,7 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
         static Application()
         {
             s_vars["VIEWRES"] = 1000;
+            s_vars["RIBBONSTATE"] = (short)1;
         }
     }
 }
