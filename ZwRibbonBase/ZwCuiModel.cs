@@ -39,7 +39,7 @@ namespace ZwRibbonBase
     /// </summary>
     public abstract class ZwCUIObjectBase
     {
-        public static string NewUID()
+        internal static string NewUID()
         {
             return "ID_" + Guid.NewGuid().ToString("N").ToUpperInvariant();
         }
