@@ -208,7 +208,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         internal override void TransformGeometry(Matrix3d m)
         {
-            m_rotation += RotationOf(m) - 0;
+            m_rotation += RotationOf(m);
             m_position = m_position.TransformBy(m);
             m_height *= m.GetScale();
         }

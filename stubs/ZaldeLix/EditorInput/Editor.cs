@@ -204,9 +204,17 @@ namespace EvnoTec.ZaldeLix.EditorInput
                 if (k != null)
                     return new PromptDoubleResult(PromptStatus.Keyword, k.GlobalName, 0);
                 double d;
-                if (double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, out d) && (d != 0 || options.AllowZero || true))
-                    return new PromptDoubleResult(PromptStatus.OK, "", d * Math.PI / 180);
-                WriteMessage("\nRequires valid numeric angle or second point.\n");
+                if (!double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, out d))
+                {
+                    WriteMessage("\nRequires valid numeric angle or second point.\n");
+                    continue;
+                }
+                if (d == 0 && !options.AllowZero)
+                {
+                    WriteMessage("\nValue must be nonzero.\n");
+                    continue;
+                }
+                return new PromptDoubleResult(PromptStatus.OK, "", d * Math.PI / 180);
             }
         }
 

@@ -208,7 +208,10 @@ namespace EvnoTec.ZaldeLix.EditorInput
     {
         private double m_default;
 
-        public PromptAngleOptions(string message) : base(message) { }
+        public PromptAngleOptions(string message) : base(message)
+        {
+            AllowZero = true;
+        }
 
         public bool AllowNone { get; set; }
         public bool AllowZero { get; set; }
