@@ -186,10 +186,10 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
 
 namespace EvnoTec.ZaldeLix.Internal
 {
-    // Window focus and display refresh: the stand-in has no drawing window.
+    // Window focus and display refresh: the stand-in has no drawing window, only the focus's state.
     public static partial class Utils
     {
-        public static void SetFocusToDwgView() { }
+        public static void SetFocusToDwgView() { ApplicationServices.Application.ViewHasFocus = true; }
 
         public static void SynchZcadDisplay() { }
     }
