@@ -1,7 +1,4 @@
 using System;
-using System.Collections.Generic;
-using System.IO;
-using EvnoTec.ZaldeLix.Runtime;
 
 namespace ZwRibbonControlsLibrary
 {
@@ -78,67 +75,12 @@ namespace ZwRibbonControlsLibrary
         }
 
         /// <summary>
-        /// Types a menu macro at the host's command line: "^C" cancels and starts a new command, a blank
-        /// or ';' is Enter. The first word of each command is its name ('_' '.' prefixes dropped), the
-        /// words after it answer its prompts.
+        /// Types a menu macro at the host's command line.
         /// </summary>
         internal static void RunMacro(string sMacro)
         {
-            if (string.IsNullOrEmpty(sMacro))
-                return;
-            foreach (string sPart in sMacro.Split(new string[] { "^C", "^c" }, StringSplitOptions.RemoveEmptyEntries))
-            {
-                string[] words = sPart.Split(new char[] { ' ', ';' });
-                List<string> input = new List<string>(words);
-                while (input.Count > 0 && input[0].Length == 0)
-                    input.RemoveAt(0);
-                if (input.Count == 0)
-                    continue;
-                string sName = input[0].TrimStart('_', '.', '\'');
-                input.RemoveAt(0);
-                if (input.Count > 0 && input[input.Count - 1].Length == 0)
-                    input.RemoveAt(input.Count - 1);
-
-                TextReader oldIn = Console.In;
-                Console.SetIn(new MacroReader(input, oldIn));
-                try
-                {
-                    if (!CommandLine.Run(sName))
-                        Console.WriteLine("Unknown command \"" + sName.ToUpperInvariant() + "\".");
-                }
-                finally
-                {
-                    Console.SetIn(oldIn);
-                }
-            }
-        }
-
-        // The answers typed by the macro, then what the user types.
-        private class MacroReader : TextReader
-        {
-            private readonly StringReader m_Macro;
-            private readonly TextReader m_Next;
-
-            public MacroReader(List<string> lines, TextReader next)
-            {
-                m_Macro = new StringReader(lines.Count == 0 ? string.Empty : string.Join("\n", lines.ToArray()) + "\n");
-                m_Next = next;
-            }
-
-            public override string ReadLine()
-            {
-                return m_Macro.Peek() >= 0 ? m_Macro.ReadLine() : m_Next.ReadLine();
-            }
-
-            public override int Peek()
-            {
-                return m_Macro.Peek() >= 0 ? m_Macro.Peek() : m_Next.Peek();
-            }
-
-            public override int Read()
-            {
-                return m_Macro.Peek() >= 0 ? m_Macro.Read() : m_Next.Read();
-            }
+            if (!string.IsNullOrEmpty(sMacro))
+                EvnoTec.ZaldeLix.ApplicationServices.Application.SendCommandString(sMacro);
         }
     }
 
