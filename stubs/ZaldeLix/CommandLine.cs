@@ -32,7 +32,6 @@ namespace EvnoTec.ZaldeLix.Runtime
                     object[] attrs;
                     try { attrs = method.GetCustomAttributes(typeof(CommandMethodAttribute), false); }
                     catch (FileNotFoundException) { continue; }
-                    catch (TypeLoadException) { continue; }
                     foreach (CommandMethodAttribute attr in attrs)
                         m_Commands[attr.GlobalName] = method;
                 }
@@ -61,12 +60,6 @@ namespace EvnoTec.ZaldeLix.Runtime
             catch (TargetInvocationException e)
             {
                 Console.WriteLine("; error: " + e.InnerException.Message);
-                if (doc != null)
-                    doc.OnCommandFailed(commandName);
-            }
-            catch (FileNotFoundException e)
-            {
-                Console.WriteLine("; error: " + e.Message);
                 if (doc != null)
                     doc.OnCommandFailed(commandName);
             }
