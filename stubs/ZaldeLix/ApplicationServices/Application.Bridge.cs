@@ -13,10 +13,10 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
         public const string ProductName = "ZALDELIX";
 
         // The host's language, as a Windows locale id (1033: English, United States).
-        public static int LanguageId { get; set; } = 1033;
+        public static int LanguageId { get; } = 1033;
 
-        // The host's OEM resource file; empty when it has none.
-        public static string CustomResourceFile { get; set; } = "";
+        // The host's OEM resource file; empty: this host has none.
+        public static string CustomResourceFile { get; } = "";
 
         // The last state the ribbon reported (0/1 minimised, 0xff01..0xff05 which bar shows).
         public static int RibbonMinimize { get; set; }
