@@ -13,12 +13,12 @@ namespace EvnoTec.ZaldeLix.Runtime
             Flags = flags;
         }
 
-        public Type ContextMenuExtensionType { get; set; }
+        public Type ContextMenuExtensionType { get; }
         public CommandFlags Flags { get; private set; }
         public string GlobalName { get; private set; }
         public string GroupName { get; private set; }
-        public string HelpFileName { get; set; }
-        public string HelpTopic { get; set; }
-        public string LocalizedNameId { get; set; }
+        public string HelpFileName { get; }
+        public string HelpTopic { get; }
+        public string LocalizedNameId { get; }
     }
 }
