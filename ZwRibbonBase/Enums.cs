@@ -113,10 +113,18 @@ namespace ZwRibbonBase
         SmallWithoutText,
     }
 
+    /// <summary>
+    /// Kind of a panel's row node in the customisation tree: a row or a sub-panel. The CUI model and
+    /// the editor name each kind differently; the names of one kind hold one value.
+    /// </summary>
     public enum EnumTreeViewNodeType
     {
         RibbonRow,
         RibbonRowPanel,
+
+        subRow = RibbonRow,
+        ProcessRow = RibbonRow,
+        SubPanel = RibbonRowPanel,
     }
 
     /// <summary>

@@ -103,8 +103,6 @@ namespace ZwRibbonBase
         MsgNewUI_PanelsRename,
         MsgNewWorkSpaceIsomExpanded,
         MsgRibbonUpDownChanged,
-        MsgSelectWorkSpace,
-        MsgShowCUIEditor,
         Msg_CUIList_RefreshButtonPic,
         Msg_Command_MouseLeave,
         Msg_DoCmd_CUIPreView_ElementChange,
@@ -137,7 +135,6 @@ namespace ZwRibbonBase
         REFLASH_CURRENTFILE_IMAGE,
         REFLASH_FILEIMAGE,
         REFRESHPROPERTY,
-        RENAMECOMMAND,
         RIBBON_ADD_TILEMODE_BUTTON,
         RIBBON_ADD_TOGGLE_BUTTON,
         RIBBON_CMD_UPDATE,
@@ -193,7 +190,8 @@ namespace ZwRibbonBase
         RIBBON_REDO_ENABLE = (int)Code.N_COMMAND_ISREDOAVAILABLE,
         RIBBON_UNDO_ENABLE = (int)Code.N_COMMAND_ISUNDOAVAILABLE,
 
-        // the same messages under the names the CUI model and the drawing feeds send them by
+        // the same messages under the names the CUI model, the drawing feeds and the ribbon's own
+        // controls send them by
         MSG_LOAD_RIBBON_RIBBONCONTOLERS = RIBBON_CREATE_CUSTOM_CONTROL,
         MSG_SET_MENUITEM = RIBBON_ADD_TILEMODE_BUTTON,
         MSG_SET_TOGGLEBUTTON = RIBBON_ADD_TOGGLE_BUTTON,
@@ -202,6 +200,9 @@ namespace ZwRibbonBase
         SHOW_TEMPIMAGE = AC_PC_COMMAND_RIBBON_IMG,
         eUpdateCCState = RIBBON_CTRL_SET_ENABLE,
         SetCurSysVarButtonState = RIBBON_UPDATE_TOGGLE_BUTTONS,
+        MsgShowCUIEditor = AC_PC_IS_HAVING_DOCUMENT,
+        MsgSelectWorkSpace = AC_COMMAND_SHOW_SETTINGS,
+        RENAMECOMMAND = SubNodeItemRename,
         UpdateLayerListContent = Msg02002001,
         UpdateLayerListCurSel = Msg02002002,
         UpdateLayerListSelection = Msg02002103,
