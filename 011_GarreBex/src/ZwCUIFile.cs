@@ -1714,7 +1714,14 @@ namespace GarreBex
 
                 XmlElement pAlias = CreateElement(ACAD_Alias);
                 pAlias.InnerText = panel.Alias;
-                XmlElement pRow1=WriteRibbonRow(panel.Row1);
+                List<XmlElement> lstRow1 = new List<XmlElement>();
+                if (panel.Row1 != null)
+                {
+                    foreach (ZwRibbonElement row in panel.Row1.SubElements)
+                    {
+                        lstRow1.Add(WriteRibbonRow(row));
+                    }
+                }
                 XmlElement pBreak = CreateElement(ACAD_RibbonPanelBreak, ACAD_UID, ACAD_Id);
                 XmlElement pBreakMD = CreateElement(ACAD_ModifiedRev, ACAD_MajorVersion, ACAD_MinorVersion, ACAD_UserVersion);
                 pBreak.AppendChild(pBreakMD);
@@ -1733,9 +1740,9 @@ namespace GarreBex
                 pPanelSource.AppendChild(pName);
                 pPanelSource.AppendChild(pDlgLau);
                 pPanelSource.AppendChild(pAlias);
-                if (pRow1 != null)
+                foreach (XmlElement pItem in lstRow1)
                 {
-                    pPanelSource.AppendChild(pRow1);
+                    pPanelSource.AppendChild(pItem);
                 }
                 pPanelSource.AppendChild(pBreak);
                 foreach (XmlElement pItem in lstRow2)

@@ -69,7 +69,7 @@ namespace GarreBex.Tests
                 "qat QAT_0001 Quick Access Toolbar 1 ID_QTUndo,ID_QTRedo,AcRibbonSeparator,ID_Line\r\n" +
                 "tab TAB_HOME Home PNL_DRAW,PNL_MODIFY\r\n" +
                 "tab RibbonConTab_TableCell Table Cell PNL_MODIFY\r\n" +
-                "panel PNL_DRAW Draw row1=RibbonRow:[RibbonRow:ROW_0001[RibbonCommandButton:BTN_0001=Line RibbonCommandButton:BTN_0002=Circle]] row2=RibbonRow:[RibbonRow:ROW_0002[RibbonCommandButton:BTN_0003=Line]]\r\n" +
+                "panel PNL_DRAW Draw row1=RibbonRow:[RibbonRow:ROW_0001[RibbonCommandButton:BTN_0001=Line RibbonCommandButton:BTN_0002=Circle] RibbonRow:ROW_0005[RibbonCommandButton:BTN_0005=Circle]] row2=RibbonRow:[RibbonRow:ROW_0002[RibbonCommandButton:BTN_0003=Line]]\r\n" +
                 "panel PNL_MODIFY Modify row1=RibbonRow:[RibbonRow:ROW_0003[RibbonRowPanel:RRP_0001[RibbonRow:ROW_0004[RibbonCommandButton:BTN_0004=Circle]] RibbonSeparator:SEP_0001]] row2=\r\n" +
                 "context AcTableCellSelected RibbonConTab_TableCell\r\n",
                 Describe(file).Replace(Environment.NewLine, "\r\n"));
