@@ -15,13 +15,10 @@ namespace Ralbezo.DeviceUtility
 
         public AccessTokenForm(string title, string startUrl, string endUrl, AuthCompletedCallback callback)
         {
-            Text = title;
             m_startUrl = startUrl;
             m_endUrl = endUrl;
             m_callback = callback;
         }
-
-        public string Text { get; private set; }
 
         /// <summary>OK once a redirect reaches the end URL (the callback has it); Cancel where a page would wait for a user.</summary>
         public DialogResult ShowDialog()

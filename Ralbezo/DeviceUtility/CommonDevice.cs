@@ -25,10 +25,7 @@ namespace Ralbezo.DeviceUtility
         protected CommonDevice(string id, string name, string path, string desc, string[] exts, bool bIgnore,
             bool bTopDirOnly, bool bCanWrite, bool bSyncDelete, string appTokenFilePath, string userTokenFilePath)
         {
-            ID = id;
-            Name = name;
             Path = path;
-            Description = desc;
             Extensions = exts;
             IgnoreExtension = bIgnore;
             SyncDelete = bSyncDelete;
@@ -40,12 +37,6 @@ namespace Ralbezo.DeviceUtility
         }
 
         #region settings
-
-        public string ID { get; private set; }
-
-        public string Name { get; private set; }
-
-        public string Description { get; private set; }
 
         public string Path { get; private set; }
 

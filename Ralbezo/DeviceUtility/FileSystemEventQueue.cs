@@ -22,27 +22,27 @@ namespace Ralbezo.DeviceUtility
 
         public void RecordEventFileCreate(IFile file)
         {
-            Record(FileSystemEventType.FileCreate, file, null);
+            Record(FileSystemEventType.FileCreate, file.RelativePathWithName);
         }
 
         public void RecordEventFileModify(IFile file)
         {
-            Record(FileSystemEventType.FileModify, file, null);
+            Record(FileSystemEventType.FileModify, file.RelativePathWithName);
         }
 
         public void RecordEventFileDelete(IFile file)
         {
-            Record(FileSystemEventType.FileDelete, file, null);
+            Record(FileSystemEventType.FileDelete, file.RelativePathWithName);
         }
 
         public void RecordEventDirCreate(string path)
         {
-            Record(FileSystemEventType.DirCreate, null, path);
+            Record(FileSystemEventType.DirCreate, path);
         }
 
         public void RecordEventDirDelete(string path)
         {
-            Record(FileSystemEventType.DirDelete, null, path);
+            Record(FileSystemEventType.DirDelete, path);
         }
 
         /// <summary>Drops the first count events (those handed on).</summary>
@@ -54,11 +54,11 @@ namespace Ralbezo.DeviceUtility
             }
         }
 
-        private void Record(FileSystemEventType type, IFile file, string path)
+        private void Record(FileSystemEventType type, string path)
         {
             lock (m_events)
             {
-                m_events.Add(new FileSystemEventArg(type, file, file != null ? file.RelativePathWithName : path));
+                m_events.Add(new FileSystemEventArg(type, path));
             }
         }
     }

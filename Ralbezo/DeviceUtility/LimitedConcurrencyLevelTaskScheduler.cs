@@ -20,8 +20,6 @@ namespace Ralbezo.DeviceUtility
             m_maxDegree = maxDegreeOfParallelism;
         }
 
-        public override int MaximumConcurrencyLevel { get { return m_maxDegree; } }
-
         protected override void QueueTask(Task task)
         {
             lock (m_queue)

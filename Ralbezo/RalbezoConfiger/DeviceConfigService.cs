@@ -15,13 +15,10 @@ namespace RalbezoConfiger
 
     public class ConfigItem
     {
-        public ConfigItem(string name, string value)
+        public ConfigItem(string value)
         {
-            Name = name;
             Value = value;
         }
-
-        public string Name { get; private set; }
 
         public string Value { get; private set; }
     }
@@ -34,8 +31,8 @@ namespace RalbezoConfiger
 
         public DeviceConfigService(string appTokenFilePath, string userTokenFilePath)
         {
-            m_tokenHost = string.IsNullOrEmpty(appTokenFilePath) ? null : new ConfigItem("appTokenFilePath", appTokenFilePath);
-            m_tokenClient = string.IsNullOrEmpty(userTokenFilePath) ? null : new ConfigItem("userTokenFilePath", userTokenFilePath);
+            m_tokenHost = string.IsNullOrEmpty(appTokenFilePath) ? null : new ConfigItem(appTokenFilePath);
+            m_tokenClient = string.IsNullOrEmpty(userTokenFilePath) ? null : new ConfigItem(userTokenFilePath);
         }
 
         public string ID { get; private set; }

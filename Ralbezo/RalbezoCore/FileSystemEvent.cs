@@ -12,17 +12,13 @@ namespace RalbezoCore
     /// <summary>One change of a device's tree.</summary>
     public class FileSystemEventArg
     {
-        public FileSystemEventArg(FileSystemEventType eventType, IFile file, string path)
+        public FileSystemEventArg(FileSystemEventType eventType, string path)
         {
             EventType = eventType;
-            File = file;
             Path = path;
         }
 
         public FileSystemEventType EventType { get; private set; }
-
-        /// <summary>The file, for file events.</summary>
-        public IFile File { get; private set; }
 
         /// <summary>Relative path of the file or directory.</summary>
         public string Path { get; private set; }

@@ -23,6 +23,7 @@ namespace Spring.Http.Converters
         void Write(object content, HttpWebRequest request);
     }
 
+    /// <summary>Base of the converters: each reads or writes only the bodies the parts exchange.</summary>
     public abstract class AbstractHttpMessageConverter : IHttpMessageConverter
     {
         protected AbstractHttpMessageConverter(params MediaType[] supportedMediaTypes)
@@ -32,16 +33,24 @@ namespace Spring.Http.Converters
 
         public IList<MediaType> SupportedMediaTypes { get; set; }
 
-        protected abstract bool Supports(Type type);
-
-        public virtual bool CanRead(Type type, MediaType mediaType)
+        protected virtual bool CanReadType(Type type)
         {
-            return Supports(type) && SupportedMediaTypes.Any(m => m.Includes(mediaType));
+            return false;
         }
 
-        public virtual bool CanWrite(Type type, MediaType mediaType)
+        protected virtual bool CanWriteType(Type type)
         {
-            return Supports(type) && SupportedMediaTypes.Any(m => m.Includes(mediaType));
+            return false;
+        }
+
+        public bool CanRead(Type type, MediaType mediaType)
+        {
+            return CanReadType(type) && SupportedMediaTypes.Any(m => m.Includes(mediaType));
+        }
+
+        public bool CanWrite(Type type, MediaType mediaType)
+        {
+            return CanWriteType(type) && SupportedMediaTypes.Any(m => m.Includes(mediaType));
         }
 
         public object Read(Type type, IClientHttpResponse response)
@@ -66,9 +75,15 @@ namespace Spring.Http.Converters
             }
         }
 
-        protected abstract object ReadInternal(Type type, byte[] body, MediaType contentType);
+        protected virtual object ReadInternal(Type type, byte[] body, MediaType contentType)
+        {
+            throw new NotSupportedException();
+        }
 
-        protected abstract byte[] WriteInternal(object content, out string contentType);
+        protected virtual byte[] WriteInternal(object content, out string contentType)
+        {
+            throw new NotSupportedException();
+        }
 
         protected static Encoding GetEncoding(MediaType contentType)
         {
@@ -76,18 +91,14 @@ namespace Spring.Http.Converters
         }
     }
 
+    /// <summary>Writes a string body as text/plain.</summary>
     public class StringHttpMessageConverter : AbstractHttpMessageConverter
     {
         public StringHttpMessageConverter() : base(MediaType.TEXT_PLAIN, MediaType.ALL) { }
 
-        protected override bool Supports(Type type)
+        protected override bool CanWriteType(Type type)
         {
             return type == typeof(string);
-        }
-
-        protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
-        {
-            return GetEncoding(contentType).GetString(body);
         }
 
         protected override byte[] WriteInternal(object content, out string contentType)
@@ -97,11 +108,12 @@ namespace Spring.Http.Converters
         }
     }
 
+    /// <summary>Reads any response body as its bytes.</summary>
     public class ByteArrayHttpMessageConverter : AbstractHttpMessageConverter
     {
         public ByteArrayHttpMessageConverter() : base(MediaType.ALL) { }
 
-        protected override bool Supports(Type type)
+        protected override bool CanReadType(Type type)
         {
             return type == typeof(byte[]);
         }
@@ -110,71 +122,25 @@ namespace Spring.Http.Converters
         {
             return body;
         }
-
-        protected override byte[] WriteInternal(object content, out string contentType)
-        {
-            contentType = MediaType.APPLICATION_OCTET_STREAM.ToString();
-            return (byte[])content;
-        }
     }
 
+    /// <summary>A resource body on its own: the parts send resources only as multipart parts (see the form converter).</summary>
     public class ResourceHttpMessageConverter : AbstractHttpMessageConverter
     {
         public ResourceHttpMessageConverter() : base(MediaType.ALL) { }
-
-        protected override bool Supports(Type type)
-        {
-            return typeof(IResource).IsAssignableFrom(type);
-        }
-
-        protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
-        {
-            return new StreamResource(new MemoryStream(body, false));
-        }
-
-        protected override byte[] WriteInternal(object content, out string contentType)
-        {
-            contentType = MediaType.APPLICATION_OCTET_STREAM.ToString();
-            return ReadAll((IResource)content);
-        }
-
-        internal static byte[] ReadAll(IResource resource)
-        {
-            using (MemoryStream buffer = new MemoryStream())
-            {
-                resource.GetStream().CopyTo(buffer);
-                return buffer.ToArray();
-            }
-        }
     }
 
     /// <summary>
     /// Form bodies: a NameValueCollection as application/x-www-form-urlencoded,
-    /// a dictionary of parts (strings or resources) as multipart/form-data.
+    /// a dictionary of resources (files) as multipart/form-data.
     /// </summary>
     public class FormHttpMessageConverter : AbstractHttpMessageConverter
     {
         public FormHttpMessageConverter() : base(MediaType.APPLICATION_FORM_URLENCODED, MediaType.MULTIPART_FORM_DATA) { }
 
-        protected override bool Supports(Type type)
+        protected override bool CanWriteType(Type type)
         {
             return typeof(NameValueCollection).IsAssignableFrom(type) || typeof(IDictionary<string, object>).IsAssignableFrom(type);
-        }
-
-        public override bool CanRead(Type type, MediaType mediaType)
-        {
-            return typeof(NameValueCollection).IsAssignableFrom(type) && MediaType.APPLICATION_FORM_URLENCODED.Includes(mediaType);
-        }
-
-        protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
-        {
-            NameValueCollection form = new NameValueCollection();
-            foreach (string pair in GetEncoding(contentType).GetString(body).Split(new[] { '&' }, StringSplitOptions.RemoveEmptyEntries))
-            {
-                string[] kv = pair.Split(new[] { '=' }, 2);
-                form.Add(Unescape(kv[0]), kv.Length > 1 ? Unescape(kv[1]) : string.Empty);
-            }
-            return form;
         }
 
         protected override byte[] WriteInternal(object content, out string contentType)
@@ -196,27 +162,16 @@ namespace Spring.Http.Converters
             {
                 foreach (KeyValuePair<string, object> part in (IDictionary<string, object>)content)
                 {
-                    IResource resource = part.Value as IResource;
+                    StreamResource resource = (StreamResource)part.Value;
+                    string fileName = resource.Uri == null ? part.Key : System.IO.Path.GetFileName(resource.Uri.LocalPath);
                     StringBuilder header = new StringBuilder();
                     header.Append("--").Append(boundary).Append("\r\n");
                     header.Append("Content-Disposition: form-data; name=\"").Append(part.Key).Append('"');
-                    byte[] data;
-                    if (resource != null)
-                    {
-                        string fileName = resource.Uri == null ? part.Key : System.IO.Path.GetFileName(resource.Uri.LocalPath);
-                        header.Append("; filename=\"").Append(fileName).Append("\"\r\n");
-                        header.Append("Content-Type: ").Append(MediaType.APPLICATION_OCTET_STREAM).Append("\r\n");
-                        data = ResourceHttpMessageConverter.ReadAll(resource);
-                    }
-                    else
-                    {
-                        header.Append("\r\n");
-                        data = Encoding.UTF8.GetBytes(Convert.ToString(part.Value));
-                    }
-                    header.Append("\r\n");
+                    header.Append("; filename=\"").Append(fileName).Append("\"\r\n");
+                    header.Append("Content-Type: ").Append(MediaType.APPLICATION_OCTET_STREAM).Append("\r\n\r\n");
                     byte[] head = Encoding.UTF8.GetBytes(header.ToString());
                     body.Write(head, 0, head.Length);
-                    body.Write(data, 0, data.Length);
+                    resource.GetStream().CopyTo(body);
                     body.Write(Encoding.ASCII.GetBytes("\r\n"), 0, 2);
                 }
                 byte[] tail = Encoding.ASCII.GetBytes("--" + boundary + "--\r\n");
@@ -224,17 +179,12 @@ namespace Spring.Http.Converters
                 return body.ToArray();
             }
         }
-
-        private static string Unescape(string text)
-        {
-            return Uri.UnescapeDataString(text.Replace('+', ' '));
-        }
     }
 }
 
 namespace Spring.Http.Converters.Json
 {
-    /// <summary>Reads JSON bodies into JSON values (through the mapper) and writes JSON values.</summary>
+    /// <summary>Reads JSON bodies into JSON values (through the mapper).</summary>
     public class SpringJsonHttpMessageConverter : AbstractHttpMessageConverter
     {
         private readonly JsonMapper m_mapper;
@@ -244,25 +194,14 @@ namespace Spring.Http.Converters.Json
             m_mapper = jsonMapper;
         }
 
-        protected override bool Supports(Type type)
+        protected override bool CanReadType(Type type)
         {
             return m_mapper.CanDeserialize(type);
-        }
-
-        public override bool CanWrite(Type type, MediaType mediaType)
-        {
-            return typeof(JsonValue).IsAssignableFrom(type) && SupportedMediaTypes.Any(m => m.Includes(mediaType));
         }
 
         protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
         {
             return m_mapper.Deserialize(type, JsonValue.Parse(GetEncoding(contentType).GetString(body)));
-        }
-
-        protected override byte[] WriteInternal(object content, out string contentType)
-        {
-            contentType = MediaType.APPLICATION_JSON + ";charset=utf-8";
-            return Encoding.UTF8.GetBytes(content.ToString());
         }
     }
 }

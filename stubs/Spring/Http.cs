@@ -128,14 +128,8 @@ namespace Spring.Http.Client
 
 namespace Spring.IO
 {
-    public interface IResource
-    {
-        Uri Uri { get; }
-
-        Stream GetStream();
-    }
-
-    public class StreamResource : IResource
+    /// <summary>A resource over a stream: sent as a multipart file part.</summary>
+    public class StreamResource
     {
         private readonly Stream m_stream;
 

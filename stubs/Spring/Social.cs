@@ -22,25 +22,21 @@ namespace Spring.Social
 
 namespace Spring.Social.OAuth2
 {
-    /// <summary>Base of an API bound to one access token: its RestTemplate sends the token as a Bearer header.</summary>
+    /// <summary>Base of an API bound to one access token: the RestTemplate it configures sends the token as a Bearer header.</summary>
     public abstract class AbstractOAuth2ApiBinding : IApiBinding
     {
         private readonly string m_accessToken;
-        private readonly RestTemplate m_restTemplate;
 
         protected AbstractOAuth2ApiBinding(string accessToken)
         {
             m_accessToken = accessToken;
-            m_restTemplate = new RestTemplate();
+            RestTemplate restTemplate = new RestTemplate();
             if (accessToken != null)
-                m_restTemplate.RequestInterceptors.Add(new HeaderInterceptor("Authorization", "Bearer " + accessToken));
-            m_restTemplate.MessageConverters = GetMessageConverters();
-            ConfigureRestTemplate(m_restTemplate);
+                restTemplate.RequestInterceptors.Add(new HeaderInterceptor("Authorization", "Bearer " + accessToken));
+            ConfigureRestTemplate(restTemplate);
         }
 
         public bool IsAuthorized { get { return m_accessToken != null; } }
-
-        public RestTemplate RestTemplate { get { return m_restTemplate; } }
 
         protected virtual void ConfigureRestTemplate(RestTemplate restTemplate)
         {
@@ -87,17 +83,14 @@ namespace Spring.Social.OAuth2
 
     public class AccessGrant
     {
-        public AccessGrant(string accessToken, string scope, string refreshToken, int? expiresIn)
+        public AccessGrant(string accessToken, string refreshToken, int? expiresIn)
         {
             AccessToken = accessToken;
-            Scope = scope;
             RefreshToken = refreshToken;
             ExpireTime = expiresIn.HasValue ? DateTime.UtcNow.AddSeconds(expiresIn.Value) : (DateTime?)null;
         }
 
         public string AccessToken { get; private set; }
-
-        public string Scope { get; private set; }
 
         public string RefreshToken { get; private set; }
 
@@ -175,7 +168,6 @@ namespace Spring.Social.OAuth2
                     ExceptionDispatchInfo.Capture(task.Exception.InnerException).Throw();
                 JsonValue result = task.Result;
                 return new AccessGrant(result.GetValue<string>("access_token"),
-                    result.ContainsName("scope") ? result.GetValue<string>("scope") : null,
                     result.ContainsName("refresh_token") ? result.GetValue<string>("refresh_token") : null,
                     result.ContainsName("expires_in") ? result.GetValue<int?>("expires_in") : null);
             }, TaskContinuationOptions.ExecuteSynchronously);
