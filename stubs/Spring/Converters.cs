@@ -31,7 +31,7 @@ namespace Spring.Http.Converters
             SupportedMediaTypes = new List<MediaType>(supportedMediaTypes);
         }
 
-        public IList<MediaType> SupportedMediaTypes { get; set; }
+        public IList<MediaType> SupportedMediaTypes { get; private set; }
 
         protected virtual bool CanReadType(Type type)
         {
