@@ -5,14 +5,12 @@ Imports System.Runtime.InteropServices
 
 Public Enum AltitudeModeGE
     RelativeToGroundAltitudeGE = 1
-    AbsoluteAltitudeGE = 2
 End Enum
 
 ''' <summary>Where the camera looks: focus point in degrees, range in metres, tilt and azimuth in degrees.</summary>
 Public Class CameraInfoGE
     Public Property FocusPointLatitude As Double
     Public Property FocusPointLongitude As Double
-    Public Property FocusPointAltitude As Double
     Public Property FocusPointAltitudeMode As AltitudeModeGE = AltitudeModeGE.RelativeToGroundAltitudeGE
     Public Property Range As Double = 10000000.0
     Public Property Tilt As Double
@@ -27,7 +25,6 @@ End Class
 Public Class ViewExtentsGE
     Public Property North As Double
     Public Property South As Double
-    Public Property East As Double
     Public Property West As Double
 End Class
 
@@ -71,7 +68,6 @@ Public Class ApplicationGE
             Dim ext As New ViewExtentsGE()
             ext.North = m_camera.FocusPointLatitude + halfLat
             ext.South = m_camera.FocusPointLatitude - halfLat
-            ext.East = m_camera.FocusPointLongitude + halfLon
             ext.West = m_camera.FocusPointLongitude - halfLon
             Return ext
         End Get
