@@ -6,16 +6,12 @@ Namespace Utils
     ''' </summary>
     Module FromZRX
         ''' <summary>
-        ''' The localized text of string table entry id (the project's resources, named by the
-        ''' number), or defaultText when the table has none. The same id gives the same text for the
-        ''' whole run, because RefWindow compares stored labels with fresh ones.
+        ''' The host's localized text of string table entry id, or defaultText when the host has none.
+        ''' The same id gives the same text for the whole run, because RefWindow compares stored labels
+        ''' with fresh ones.
         ''' </summary>
         Public Function LoadRes(ByVal id As UInteger, ByVal defaultText As String) As String
-            Dim text As String = Nothing
-            Try
-                text = My.Resources.ResourceManager.GetString(id.ToString(Globalization.CultureInfo.InvariantCulture))
-            Catch ex As Resources.MissingManifestResourceException
-            End Try
+            Dim text As String = Application.GetResourceString(id)
             If String.IsNullOrEmpty(text) Then
                 Return defaultText
             End If

@@ -136,6 +136,12 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
                 h(null, new SystemVariableChangedEventArgs(name.ToUpperInvariant(), true));
         }
 
+        // The host's localized string table entry for a resource id; the stand-in host ships no string table.
+        public static string GetResourceString(uint id)
+        {
+            return null;
+        }
+
         private static string RecordName(ObjectId id)
         {
             SymbolTableRecord rec = id.IsValid ? id.Database.Find(id.Value) as SymbolTableRecord : null;
