@@ -24,15 +24,7 @@ Public Class UCSGetCornerHelper
         Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(334, "Other corner:"))
         jppo.UseBasePoint = True
         jppo.BasePoint = _basePt
-        Dim ppr As PromptPointResult = prompts.AcquirePoint(jppo)
-        If ppr.Status <> PromptStatus.OK Then
-            Return SamplerStatus.Cancel
-        End If
-        If ppr.Value = _curPt Then
-            Return SamplerStatus.NoChange
-        End If
-        _curPt = ppr.Value
-        Return SamplerStatus.OK
+        Return JigCursor.Acquire(prompts, jppo, _curPt)
     End Function
 
     ''' <summary>
@@ -69,15 +61,7 @@ Public Class BlockPreviewHelper
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
         Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(322, "Specify insertion point:"))
-        Dim ppr As PromptPointResult = prompts.AcquirePoint(jppo)
-        If ppr.Status <> PromptStatus.OK Then
-            Return SamplerStatus.Cancel
-        End If
-        If ppr.Value = _curPt Then
-            Return SamplerStatus.NoChange
-        End If
-        _curPt = ppr.Value
-        Return SamplerStatus.OK
+        Return JigCursor.Acquire(prompts, jppo, _curPt)
     End Function
 
     Protected Overrides Function Update() As Boolean
@@ -86,3 +70,21 @@ Public Class BlockPreviewHelper
         Return True
     End Function
 End Class
+
+Module JigCursor
+    ''' <summary>
+    ''' Takes the dragged cursor into curPt (world coordinates): Cancel when the prompt is not
+    ''' answered, NoChange when the cursor has not moved.
+    ''' </summary>
+    Function Acquire(ByVal prompts As JigPrompts, ByVal jppo As JigPromptPointOptions, ByRef curPt As Point3d) As SamplerStatus
+        Dim ppr As PromptPointResult = prompts.AcquirePoint(jppo)
+        If ppr.Status <> PromptStatus.OK Then
+            Return SamplerStatus.Cancel
+        End If
+        If ppr.Value = curPt Then
+            Return SamplerStatus.NoChange
+        End If
+        curPt = ppr.Value
+        Return SamplerStatus.OK
+    End Function
+End Module
