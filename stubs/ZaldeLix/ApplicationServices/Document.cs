@@ -40,8 +40,6 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
         {
             m_expression = firstLine;
         }
-
-        public string FirstLine { get { return m_expression; } }
     }
 
     public delegate void LispWillStartEventHandler(object sender, LispWillStartEventArgs e);

@@ -55,11 +55,6 @@ namespace EvnoTec.ZaldeLix.Colors
             return new Color(ColorMethod.ByColor, -1, red, green, blue);
         }
 
-        public static Color FromColor(System.Drawing.Color color)
-        {
-            return FromRgb(color.R, color.G, color.B);
-        }
-
         public ColorMethod ColorMethod { get { return m_method; } }
 
         // ACI number; for a true colour the nearest index.
@@ -67,10 +62,6 @@ namespace EvnoTec.ZaldeLix.Colors
         {
             get { return m_method == ColorMethod.ByColor ? NearestAci(m_r, m_g, m_b) : m_index; }
         }
-
-        public byte Red { get { return m_r; } }
-        public byte Green { get { return m_g; } }
-        public byte Blue { get { return m_b; } }
 
         public System.Drawing.Color ColorValue
         {
@@ -80,9 +71,6 @@ namespace EvnoTec.ZaldeLix.Colors
         public bool IsByAci { get { return m_method == ColorMethod.ByAci; } }
         public bool IsByLayer { get { return m_method == ColorMethod.ByLayer; } }
         public bool IsByBlock { get { return m_method == ColorMethod.ByBlock; } }
-        public bool IsByColor { get { return m_method == ColorMethod.ByColor; } }
-        public bool IsForeground { get { return m_method == ColorMethod.Foreground; } }
-        public bool IsNone { get { return m_method == ColorMethod.None; } }
 
         private static readonly string[] s_names = { "", "red", "yellow", "green", "cyan", "blue", "magenta", "white" };
 

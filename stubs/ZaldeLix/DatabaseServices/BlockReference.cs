@@ -144,12 +144,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_position = value; }
         }
 
-        public string TextString
-        {
-            get { return m_text; }
-            set { m_text = value ?? ""; }
-        }
-
         public double Height
         {
             get { return m_height; }
@@ -225,12 +219,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_location; }
             set { m_location = value; }
-        }
-
-        public string Contents
-        {
-            get { return m_contents; }
-            set { m_contents = value ?? ""; }
         }
 
         public string Text { get { return m_contents; } }

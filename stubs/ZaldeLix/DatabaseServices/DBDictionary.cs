@@ -145,8 +145,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             get { return m_plotSettingsName; }
             set { m_plotSettingsName = value ?? ""; }
         }
-
-        public bool ModelType { get { return m_modelType; } }
     }
 
     public partial class Layout : PlotSettings

@@ -19,9 +19,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         public ObjectId OwnerId { get { return m_ownerId; } }
         public Database Database { get { return m_id.Database; } }
         public bool IsErased { get { return m_erased; } }
-        public bool IsNewObject { get { return m_id.IsNull; } }
-        public bool IsWriteEnabled { get { return m_openedForWrite; } }
-        public bool IsReadEnabled { get { return true; } }
 
         // True while the object is open for write (what was changed is reported on commit/close).
         public bool IsModified { get { return m_openedForWrite; } }
@@ -40,10 +37,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             if (tr != null)
                 tr.MarkWritten(this);
             m_openedForWrite = true;
-        }
-
-        public void DowngradeOpen()
-        {
         }
 
         public void Erase()
@@ -115,14 +108,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             }
         }
 
-        public ResultBuffer GetXDataForApplication(string applicationName)
-        {
-            foreach (KeyValuePair<string, List<TypedValue>> app in ResultBuffer.SplitXData(m_xdata))
-                if (string.Equals(app.Key, applicationName, StringComparison.OrdinalIgnoreCase))
-                    return new ResultBuffer(app.Value.ToArray());
-            return null;
-        }
-
         private static void RemoveApp(List<TypedValue> values, string app)
         {
             List<TypedValue> kept = new List<TypedValue>();
@@ -187,8 +172,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             m_erased = erased;
         }
-
-        public bool Erased { get { return m_erased; } }
     }
 
     public delegate void ObjectEventHandler(object sender, ObjectEventArgs e);

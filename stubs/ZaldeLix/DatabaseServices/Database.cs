@@ -74,7 +74,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         public ObjectId GroupDictionaryId { get { return NamedDictionary("ACAD_GROUP"); } }
         public ObjectId LayoutDictionaryId { get { return NamedDictionary("ACAD_LAYOUT"); } }
-        public ObjectId PlotSettingsDictionaryId { get { return NamedDictionary("ACAD_PLOTSETTINGS"); } }
         public ObjectId TableStyleDictionaryId { get { return NamedDictionary("ACAD_TABLESTYLE"); } }
         public ObjectId MLeaderStyleDictionaryId { get { return NamedDictionary("ACAD_MLEADERSTYLE"); } }
 
@@ -141,11 +140,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         public DimStyleTableRecord DimstyleData
         {
             set { m_dimstyleData = value == null ? null : (DimStyleTableRecord)value.Clone(); }
-        }
-
-        public DimStyleTableRecord GetDimstyleData()
-        {
-            return m_dimstyleData;
         }
 
         public ObjectId Tablestyle
@@ -235,13 +229,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 return parentStyle;
             ObjectId child = TableRecord(m_dimStyleTableId, rec.Name + suffix);
             return child.IsNull ? parentStyle : child;
-        }
-
-        public ObjectId GetObjectId(bool createIfNotFound, Handle objHandle, int identifier)
-        {
-            if (m_objects.ContainsKey(objHandle.Value))
-                return new ObjectId(this, objHandle.Value);
-            throw new Runtime.Exception(Runtime.ErrorStatus.KeyNotFound);
         }
 
         public void Dispose()
@@ -341,11 +328,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             object v;
             return m_vars.TryGetValue(name, out v) && v is T ? (T)v : defaultValue;
-        }
-
-        internal bool HasVar(string name)
-        {
-            return m_vars.ContainsKey(name);
         }
 
         internal IEnumerable<KeyValuePair<string, object>> Vars

@@ -32,44 +32,10 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_layerId = value; }
         }
 
-        public string Layer
-        {
-            get
-            {
-                LayerTableRecord rec = m_layerId.IsValid ? m_layerId.Database.Find(m_layerId.Value) as LayerTableRecord : null;
-                return rec == null ? "" : rec.Name;
-            }
-            set
-            {
-                Database db = Database ?? HostApplicationServices.WorkingDatabase;
-                ObjectId id = db.TableRecord(db.LayerTableId, value);
-                if (id.IsNull)
-                    throw new Runtime.Exception(Runtime.ErrorStatus.KeyNotFound, value);
-                m_layerId = id;
-            }
-        }
-
         public ObjectId LinetypeId
         {
             get { return m_linetypeId; }
             set { m_linetypeId = value; }
-        }
-
-        public string Linetype
-        {
-            get
-            {
-                LinetypeTableRecord rec = m_linetypeId.IsValid ? m_linetypeId.Database.Find(m_linetypeId.Value) as LinetypeTableRecord : null;
-                return rec == null ? "" : rec.Name;
-            }
-            set
-            {
-                Database db = Database ?? HostApplicationServices.WorkingDatabase;
-                ObjectId id = db.TableRecord(db.LinetypeTableId, value);
-                if (id.IsNull)
-                    throw new Runtime.Exception(Runtime.ErrorStatus.KeyNotFound, value);
-                m_linetypeId = id;
-            }
         }
 
         public LineWeight LineWeight
@@ -78,19 +44,11 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_lineWeight = value; }
         }
 
-        public double LinetypeScale
-        {
-            get { return m_linetypeScale; }
-            set { m_linetypeScale = value; }
-        }
-
         public bool Visible
         {
             get { return m_visible; }
             set { m_visible = value; }
         }
-
-        public ObjectId BlockId { get { return OwnerId; } }
 
         public string BlockName
         {
@@ -128,17 +86,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         internal virtual IEnumerable<Point3d> ExtentPoints()
         {
             yield break;
-        }
-
-        public Extents3d GeometricExtents
-        {
-            get
-            {
-                List<Point3d> pts = new List<Point3d>(ExtentPoints());
-                if (pts.Count == 0)
-                    throw new Runtime.Exception(Runtime.ErrorStatus.InvalidExtents);
-                return Extents3d.FromPoints(pts);
-            }
         }
 
         public Extents3d? Bounds
@@ -225,16 +172,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         public Point3d StartPoint { get { return GetPointAtParameter(StartParam); } }
         public Point3d EndPoint { get { return GetPointAtParameter(EndParam); } }
 
-        public double GetDistAtPoint(Point3d point)
-        {
-            return GetDistanceAtParameter(GetParameterAtPoint(point));
-        }
-
-        public Point3d GetPointAtDist(double dist)
-        {
-            return GetPointAtParameter(GetParameterAtDistance(dist));
-        }
-
         public double GetParameterAtPoint(Point3d point)
         {
             double t = ClosestParameter(point);
@@ -242,11 +179,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             if (p.DistanceTo(point) > 1e-6 * Math.Max(1, Math.Abs(point.X) + Math.Abs(point.Y)))
                 throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput, "Point is not on the curve");
             return t;
-        }
-
-        public Point3d GetClosestPointTo(Point3d point, bool extend)
-        {
-            return GetPointAtParameter(ClosestParameter(point));
         }
 
         public virtual double Area
@@ -303,7 +235,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         public double Length { get { return m_start.DistanceTo(m_end); } }
         public double Angle { get { return NormAngle(Math.Atan2(m_end.Y - m_start.Y, m_end.X - m_start.X)); } }
-        public Vector3d Delta { get { return m_end - m_start; } }
 
         public override double StartParam { get { return 0; } }
         public override double EndParam { get { return Length; } }
@@ -376,9 +307,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             get { return m_normal; }
             set { m_normal = value; }
         }
-
-        public double Diameter { get { return 2 * m_radius; } }
-        public double Circumference { get { return 2 * Math.PI * m_radius; } }
 
         public override double StartParam { get { return 0; } }
         public override double EndParam { get { return 2 * Math.PI; } }

@@ -60,11 +60,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             m_loaded = true;
         }
 
-        public void Unload(bool modifyDatabase)
-        {
-            m_loaded = false;
-        }
-
         public static ObjectId GetImageDictionary(Database database)
         {
             return database.NamedDictionary("ACAD_IMAGE_DICT");
@@ -154,14 +149,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             vertices.CopyTo(m_clip, 0);
         }
 
-        public Point2dCollection GetClipBoundary()
-        {
-            Point2dCollection pts = new Point2dCollection();
-            foreach (Point2d p in m_clip)
-                pts.Add(p);
-            return pts;
-        }
-
         public ClipBoundaryType ClipBoundaryType { get { return m_clipType; } }
 
         public bool IsClipped
@@ -206,12 +193,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_description = value ?? ""; }
         }
 
-        public bool Selectable
-        {
-            get { return m_selectable; }
-            set { m_selectable = value; }
-        }
-
         public bool IsAnonymous { get { return m_anonymous; } }
 
         public void SetAnonymous() { m_anonymous = true; }
@@ -225,8 +206,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 return dict == null ? "" : dict.NameAt(ObjectId);
             }
         }
-
-        public int NumEntities { get { return GetAllEntityIds().Length; } }
 
         public void Append(ObjectId id)
         {
@@ -319,9 +298,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices.Filters
         }
 
         public Vector3d Normal { get { return m_normal; } }
-        public double Elevation { get { return m_elevation; } }
-        public double FrontClip { get { return m_front; } }
-        public double BackClip { get { return m_back; } }
         public bool Enabled { get { return m_enabled; } }
     }
 

@@ -45,15 +45,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         internal long Value { get { return m_handle; } }
 
-        public Runtime.RXClass ObjectClass
-        {
-            get
-            {
-                DBObject obj = IsNull ? null : m_db.Find(m_handle);
-                return obj == null ? null : obj.GetRXClass();
-            }
-        }
-
         // Opens the object outside a transaction; the caller closes it with DBObject.Close.
         public DBObject Open(OpenMode mode)
         {

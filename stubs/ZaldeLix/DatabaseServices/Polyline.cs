@@ -41,12 +41,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             m_vertices.Insert(index, new Vertex { Point = pt, Bulge = bulge, StartWidth = startWidth, EndWidth = endWidth });
         }
 
-        public void RemoveVertexAt(int index)
-        {
-            CheckIndex(index);
-            m_vertices.RemoveAt(index);
-        }
-
         public int NumberOfVertices { get { return m_vertices.Count; } }
 
         public new bool Closed
@@ -55,22 +49,10 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_closed = value; }
         }
 
-        public double Elevation
-        {
-            get { return m_elevation; }
-            set { m_elevation = value; }
-        }
-
         public Vector3d Normal
         {
             get { return m_normal; }
             set { m_normal = value; }
-        }
-
-        public double ConstantWidth
-        {
-            get { return m_constantWidth; }
-            set { m_constantWidth = value; }
         }
 
         public bool IsOnlyLines
@@ -102,30 +84,11 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             return new Point3d(p.X, p.Y, m_elevation);
         }
 
-        public void SetPointAt(int index, Point2d pt)
-        {
-            CheckIndex(index);
-            Vertex v = m_vertices[index];
-            v.Point = pt;
-            m_vertices[index] = v;
-        }
-
         public double GetBulgeAt(int index)
         {
             CheckIndex(index);
             return m_vertices[index].Bulge;
         }
-
-        public void SetBulgeAt(int index, double bulge)
-        {
-            CheckIndex(index);
-            Vertex v = m_vertices[index];
-            v.Bulge = bulge;
-            m_vertices[index] = v;
-        }
-
-        public double GetStartWidthAt(int index) { CheckIndex(index); return m_vertices[index].StartWidth; }
-        public double GetEndWidthAt(int index) { CheckIndex(index); return m_vertices[index].EndWidth; }
 
         private int SegmentCount
         {
@@ -157,13 +120,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             bool cw = sweep < 0;
             double start = cw ? NormAngle(-a0) : a0;
             return new CircularArc2d(c, r, start, start + Math.Abs(sweep), Vector2d.XAxis, cw);
-        }
-
-        public LineSegment2d GetLineSegment2dAt(int index)
-        {
-            if (GetSegmentType(index) != SegmentType.Line)
-                throw new Runtime.Exception(Runtime.ErrorStatus.NotApplicable);
-            return new LineSegment2d(m_vertices[index].Point, m_vertices[(index + 1) % m_vertices.Count].Point);
         }
 
         // Centre, radius and signed swept angle (positive counter-clockwise) of a bulged segment.

@@ -28,12 +28,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 m_weights[i] = rational && weights != null && i < weights.Count ? weights[i] : 1.0;
         }
 
-        public int Degree { get { return m_degree; } }
-        public int NumControlPoints { get { return m_points.Length; } }
-        public Point3d GetControlPointAt(int index) { return m_points[index]; }
-        public double WeightAt(int index) { return m_weights[index]; }
-        public bool IsRational { get { return Array.Exists(m_weights, w => w != 1.0); } }
-
         public override double StartParam { get { return m_knots.Length == 0 ? 0 : m_knots[m_degree]; } }
         public override double EndParam { get { return m_knots.Length == 0 ? 0 : m_knots[m_knots.Length - m_degree - 1]; } }
 

@@ -97,8 +97,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_name != null && m_name.IndexOf('|') > 0; }
         }
-
-        public bool IsResolved { get { return true; } }
     }
 
     public partial class BlockTable : SymbolTable { }
@@ -118,7 +116,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private string m_pathName = "";
         private bool m_isOverlay;
         private Point3d m_origin;
-        private string m_comments = "";
 
         public static string ModelSpace { get { return "*Model_Space"; } }
         public static string PaperSpace { get { return "*Paper_Space"; } }
@@ -177,35 +174,12 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             get { return m_origin; }
             set { m_origin = value; }
         }
-
-        public string Comments
-        {
-            get { return m_comments; }
-            set { m_comments = value ?? ""; }
-        }
-
-        // The references to this block anywhere in the drawing.
-        public ObjectIdCollection GetBlockReferenceIds(bool directOnly, bool forceValidity)
-        {
-            ObjectIdCollection ids = new ObjectIdCollection();
-            Database db = Database;
-            if (db == null)
-                return ids;
-            foreach (DBObject obj in new List<DBObject>(db.Objects))
-            {
-                BlockReference br = obj as BlockReference;
-                if (br != null && !br.IsErased && br.BlockTableRecord == m_id && !br.OwnerId.IsNull)
-                    ids.Add(br.ObjectId);
-            }
-            return ids;
-        }
     }
 
     public partial class LayerTableRecord : SymbolTableRecord
     {
         private Color m_color = Color.FromColorIndex(ColorMethod.ByAci, 7);
-        private bool m_off, m_frozen, m_locked, m_hidden;
-        private bool m_plottable = true;
+        private bool m_off, m_frozen, m_locked;
         private LineWeight m_lineWeight = LineWeight.ByLineWeightDefault;
         private ObjectId m_linetypeId;
         private string m_description = "";
@@ -234,18 +208,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_locked = value; }
         }
 
-        public bool IsHidden
-        {
-            get { return m_hidden; }
-            set { m_hidden = value; }
-        }
-
-        public bool IsPlottable
-        {
-            get { return m_plottable; }
-            set { m_plottable = value; }
-        }
-
         public LineWeight LineWeight
         {
             get { return m_lineWeight; }
@@ -263,8 +225,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             get { return m_description; }
             set { m_description = value ?? ""; }
         }
-
-        public bool IsUsed { get { return true; } }
     }
 
     public partial class LinetypeTableRecord : SymbolTableRecord
@@ -278,12 +238,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_description = value ?? ""; }
         }
 
-        public string Comments
-        {
-            get { return m_description; }
-            set { m_description = value ?? ""; }
-        }
-
         public int NumDashes
         {
             get { return m_dashes.Length; }
@@ -291,7 +245,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         }
 
         public double DashLengthAt(int index) { return m_dashes[index]; }
-        public void SetDashLengthAt(int index, double value) { m_dashes[index] = value; }
 
         public double PatternLength
         {
@@ -309,9 +262,9 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private string m_fileName = "";
         private string m_bigFontFileName = "";
-        private double m_textSize, m_xScale = 1, m_obliquingAngle, m_priorSize = 2.5;
+        private double m_textSize, m_xScale = 1, m_obliquingAngle;
         private byte m_flagBits;
-        private bool m_isShapeFile, m_isVertical;
+        private bool m_isShapeFile;
         private GraphicsInterface.FontDescriptor m_font;
 
         public string FileName
@@ -330,12 +283,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_textSize; }
             set { m_textSize = value; }
-        }
-
-        public double PriorSize
-        {
-            get { return m_priorSize; }
-            set { m_priorSize = value; }
         }
 
         public double XScale
@@ -362,12 +309,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_isShapeFile; }
             set { m_isShapeFile = value; }
-        }
-
-        public bool IsVertical
-        {
-            get { return m_isVertical; }
-            set { m_isVertical = value; }
         }
 
         public GraphicsInterface.FontDescriptor Font
@@ -531,9 +472,5 @@ namespace EvnoTec.ZaldeLix.GraphicsInterface
         }
 
         public string TypeFace { get { return m_typeFace ?? ""; } }
-        public bool Bold { get { return m_bold; } }
-        public bool Italic { get { return m_italic; } }
-        public int CharacterSet { get { return m_charset; } }
-        public int PitchAndFamily { get { return m_pitchAndFamily; } }
     }
 }

@@ -138,8 +138,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             get { return m_stack.Count == 0 ? null : m_stack[m_stack.Count - 1]; }
         }
 
-        public int NumberOfActiveTransactions { get { return m_stack.Count; } }
-
         public Transaction StartTransaction()
         {
             Transaction tr = new Transaction(this);

@@ -68,8 +68,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
 
         public void UpdateScreen() { }
 
-        public void Regen() { }
-
         public void WriteMessage(string message)
         {
             Console.Out.Write(message);
@@ -176,11 +174,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
             return GetNumber(options, options.UseDefaultValue, options.DefaultValue, 1.0);
         }
 
-        public PromptDoubleResult GetDistance(PromptDistanceOptions options)
-        {
-            return GetNumber(options, options.UseDefaultValue, options.DefaultValue, 1.0);
-        }
-
         // Degrees typed, radians returned.
         public PromptDoubleResult GetAngle(PromptAngleOptions options)
         {
@@ -259,17 +252,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
                 }
                 return new PromptDoubleResult(PromptStatus.OK, "", d * factor);
             }
-        }
-
-        public PromptIntegerResult GetInteger(string message)
-        {
-            return GetInteger(new PromptIntegerOptions(message));
-        }
-
-        public PromptIntegerResult GetInteger(PromptIntegerOptions options)
-        {
-            PromptDoubleResult r = GetNumber(options, options.UseDefaultValue, options.DefaultValue, 1.0);
-            return new PromptIntegerResult(r.Status, r.StringResult, (int)Math.Round(r.Value));
         }
 
         public PromptResult GetKeywords(string message, params string[] globalKeywords)

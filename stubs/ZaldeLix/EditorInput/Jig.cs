@@ -143,7 +143,7 @@ namespace EvnoTec.ZaldeLix.GraphicsInterface
 {
     public partial class Drawable : Runtime.RXObject { }
 
-    // Where a jig draws its preview; the stand-in has no screen, so it keeps what was drawn.
+    // Where a jig draws its preview; the stand-in has no screen, so nothing is drawn.
     public partial class WorldDraw
     {
         private readonly WorldGeometry m_geometry = new WorldGeometry();
@@ -153,25 +153,18 @@ namespace EvnoTec.ZaldeLix.GraphicsInterface
 
     public partial class WorldGeometry
     {
-        private readonly System.Collections.Generic.List<object> m_drawn = new System.Collections.Generic.List<object>();
-
-        internal System.Collections.Generic.List<object> Drawn { get { return m_drawn; } }
-
         public bool Polygon(Point3dCollection points)
         {
-            m_drawn.Add(points);
             return true;
         }
 
         public bool Polyline(Point3dCollection points, Vector3d normal, IntPtr subEntityMarker)
         {
-            m_drawn.Add(points);
             return true;
         }
 
         public bool Draw(Drawable value)
         {
-            m_drawn.Add(value);
             return true;
         }
     }

@@ -137,18 +137,7 @@ namespace EvnoTec.ZaldeLix.EditorInput
         public bool AllowNone { get; set; }
         public bool UseBasePoint { get; set; }
         public Point3d BasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
         public bool AllowArbitraryInput { get; set; }
-    }
-
-    public partial class PromptCornerOptions : PromptPointOptions
-    {
-        public PromptCornerOptions(string message, Point3d basePoint)
-            : base(message)
-        {
-            BasePoint = basePoint;
-            UseBasePoint = true;
-        }
     }
 
     public abstract partial class PromptNumericalOptions : PromptOptions
@@ -177,30 +166,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
             get { return m_default; }
             set { m_default = value; UseDefaultValue = true; }
         }
-    }
-
-    public partial class PromptDistanceOptions : PromptDoubleOptions
-    {
-        public PromptDistanceOptions(string message) : base(message) { }
-
-        public bool UseBasePoint { get; set; }
-        public Point3d BasePoint { get; set; }
-    }
-
-    public partial class PromptIntegerOptions : PromptNumericalOptions
-    {
-        private int m_default;
-
-        public PromptIntegerOptions(string message) : base(message) { }
-
-        public int DefaultValue
-        {
-            get { return m_default; }
-            set { m_default = value; UseDefaultValue = true; }
-        }
-
-        public int LowerLimit { get; set; }
-        public int UpperLimit { get; set; }
     }
 
     // Angles are typed in degrees and returned in radians.
@@ -295,17 +260,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
         }
 
         public double Value { get; private set; }
-    }
-
-    public partial class PromptIntegerResult : PromptResult
-    {
-        internal PromptIntegerResult(PromptStatus status, string stringResult, int value)
-            : base(status, stringResult)
-        {
-            Value = value;
-        }
-
-        public int Value { get; private set; }
     }
 
     public partial class PromptSelectionResult

@@ -220,8 +220,6 @@ namespace EvnoTec.ZaldeLix.Geometry
         public double Radius { get { return m_radius; } }
         public double StartAngle { get { return m_start; } }
         public double EndAngle { get { return m_end; } }
-        public Vector2d ReferenceVector { get { return m_ref; } }
-        public bool IsClockWise { get { return m_clockwise; } }
 
         // Point at an angle measured like StartAngle/EndAngle.
         public Point2d EvaluatePoint(double angle)
@@ -233,21 +231,5 @@ namespace EvnoTec.ZaldeLix.Geometry
         public Point2d StartPoint { get { return EvaluatePoint(m_start); } }
         public Point2d EndPoint { get { return EvaluatePoint(m_end); } }
         public double Length { get { return (m_end - m_start) * m_radius; } }
-    }
-
-    public partial class LineSegment2d
-    {
-        private readonly Point2d m_start, m_end;
-
-        public LineSegment2d(Point2d start, Point2d end)
-        {
-            m_start = start;
-            m_end = end;
-        }
-
-        public Point2d StartPoint { get { return m_start; } }
-        public Point2d EndPoint { get { return m_end; } }
-        public double Length { get { return m_start.GetDistanceTo(m_end); } }
-        public Vector2d Direction { get { return m_start.GetVectorTo(m_end).GetNormal(); } }
     }
 }

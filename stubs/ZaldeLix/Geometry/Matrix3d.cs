@@ -30,15 +30,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             return new Matrix3d(new double[] { 1, 0, 0, v.X, 0, 1, 0, v.Y, 0, 0, 1, v.Z, 0, 0, 0, 1 });
         }
 
-        public static Matrix3d Scaling(double scale, Point3d center)
-        {
-            return new Matrix3d(new double[] {
-                scale, 0, 0, center.X * (1 - scale),
-                0, scale, 0, center.Y * (1 - scale),
-                0, 0, scale, center.Z * (1 - scale),
-                0, 0, 0, 1 });
-        }
-
         // Rotation by angle (radians, counter-clockwise looking down the axis) about the axis through center.
         public static Matrix3d Rotation(double angle, Vector3d axis, Point3d center)
         {
@@ -55,18 +46,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             return new Matrix3d(new double[] { r[0], r[1], r[2], tx, r[3], r[4], r[5], ty, r[6], r[7], r[8], tz, 0, 0, 0, 1 });
         }
 
-        public static Matrix3d Mirroring(Plane plane)
-        {
-            Vector3d n = plane.Normal.GetNormal();
-            Point3d p = plane.PointOnPlane;
-            double d = -(n.X * p.X + n.Y * p.Y + n.Z * p.Z);
-            return new Matrix3d(new double[] {
-                1 - 2 * n.X * n.X, -2 * n.X * n.Y, -2 * n.X * n.Z, -2 * n.X * d,
-                -2 * n.X * n.Y, 1 - 2 * n.Y * n.Y, -2 * n.Y * n.Z, -2 * n.Y * d,
-                -2 * n.X * n.Z, -2 * n.Y * n.Z, 1 - 2 * n.Z * n.Z, -2 * n.Z * d,
-                0, 0, 0, 1 });
-        }
-
         // The matrix that maps the "from" coordinate system onto the "to" one.
         public static Matrix3d AlignCoordinateSystem(Point3d fromOrigin, Vector3d fromXAxis, Vector3d fromYAxis, Vector3d fromZAxis,
             Point3d toOrigin, Vector3d toXAxis, Vector3d toYAxis, Vector3d toZAxis)
@@ -74,17 +53,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             Matrix3d from = FromAxes(fromOrigin, fromXAxis, fromYAxis, fromZAxis);
             Matrix3d to = FromAxes(toOrigin, toXAxis, toYAxis, toZAxis);
             return to * from.Inverse();
-        }
-
-        public static Matrix3d PlaneToWorld(Plane plane)
-        {
-            CoordinateSystem3d cs = plane.GetCoordinateSystem();
-            return FromAxes(cs.Origin, cs.Xaxis, cs.Yaxis, cs.Zaxis);
-        }
-
-        public static Matrix3d WorldToPlane(Plane plane)
-        {
-            return PlaneToWorld(plane).Inverse();
         }
 
         private static Matrix3d FromAxes(Point3d o, Vector3d x, Vector3d y, Vector3d z)
@@ -101,11 +69,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             }
         }
 
-        public Vector3d Translation
-        {
-            get { return new Vector3d(this[0, 3], this[1, 3], this[2, 3]); }
-        }
-
         public double Determinant
         {
             get
@@ -114,17 +77,6 @@ namespace EvnoTec.ZaldeLix.Geometry
                      - this[0, 1] * (this[1, 0] * this[2, 2] - this[1, 2] * this[2, 0])
                      + this[0, 2] * (this[1, 0] * this[2, 1] - this[1, 1] * this[2, 0]);
             }
-        }
-
-        public bool IsUniscaledOrtho()
-        {
-            Vector3d x = new Vector3d(this[0, 0], this[1, 0], this[2, 0]);
-            Vector3d y = new Vector3d(this[0, 1], this[1, 1], this[2, 1]);
-            Vector3d z = new Vector3d(this[0, 2], this[1, 2], this[2, 2]);
-            double l = x.Length;
-            return Math.Abs(y.Length - l) < 1e-9 * Math.Max(1, l) && Math.Abs(z.Length - l) < 1e-9 * Math.Max(1, l)
-                && Math.Abs(x.DotProduct(y)) < 1e-9 * Math.Max(1, l * l) && Math.Abs(x.DotProduct(z)) < 1e-9 * Math.Max(1, l * l)
-                && Math.Abs(y.DotProduct(z)) < 1e-9 * Math.Max(1, l * l);
         }
 
         // Uniform scale part of the matrix (length of the transformed X axis).
@@ -179,9 +131,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             }
             return new Matrix3d(inv);
         }
-
-        public Matrix3d PreMultiplyBy(Matrix3d left) { return left * this; }
-        public Matrix3d PostMultiplyBy(Matrix3d right) { return this * right; }
 
         public double[] ToArray()
         {
@@ -259,7 +208,6 @@ namespace EvnoTec.ZaldeLix.Geometry
         public Point3d Origin { get { return m_origin; } }
         public Vector3d Xaxis { get { return m_x; } }
         public Vector3d Yaxis { get { return m_y; } }
-        public Vector3d Zaxis { get { return m_x.CrossProduct(m_y); } }
     }
 
     public partial class Plane
@@ -278,7 +226,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             m_normal = normal.GetNormal();
         }
 
-        public Point3d PointOnPlane { get { return m_origin; } }
         public Vector3d Normal { get { return m_normal; } }
 
         // Origin and axes of the plane (X by the arbitrary-axis rule for its normal).

@@ -66,24 +66,9 @@ namespace EvnoTec.ZaldeLix.Runtime
             get { return "Zc" + (m_type.Name.StartsWith("DB") ? m_type.Name : "Db" + m_type.Name); }
         }
 
-        public string DxfName
-        {
-            get { return m_type.Name.ToUpperInvariant(); }
-        }
-
         public Type ManagedType
         {
             get { return m_type; }
-        }
-
-        public RXClass MyParent
-        {
-            get { return m_type.BaseType == null || m_type.BaseType == typeof(object) ? null : GetClass(m_type.BaseType); }
-        }
-
-        public bool IsDerivedFrom(RXClass other)
-        {
-            return other != null && other.m_type.IsAssignableFrom(m_type);
         }
 
         public static RXClass GetClass(Type type)
