@@ -218,13 +218,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
     public partial class HostApplicationServices
     {
-        private readonly List<string> m_searchPaths = new List<string>();
-
-        // Folders searched after the drawing's own folder and the current folder.
-        public IList<string> SupportPaths { get { return m_searchPaths; } }
-
-        // The full path of the file: as given, else by its name in the drawing's folder, the current
-        // folder and the support folders. Throws when it is nowhere.
+        // The full path of the file: as given, else by its name in the drawing's folder or the current
+        // folder. Throws when it is nowhere.
         public string FindFile(string fileName, Database database, FindFileHint hint)
         {
             if (string.IsNullOrEmpty(fileName))
@@ -238,7 +233,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             if (database != null && !string.IsNullOrEmpty(database.Filename) && Path.IsPathRooted(database.Filename))
                 folders.Add(Path.GetDirectoryName(database.Filename));
             folders.Add(Directory.GetCurrentDirectory());
-            folders.AddRange(m_searchPaths);
             string bare = Path.GetFileName(name.Replace('\\', Path.DirectorySeparatorChar));
             foreach (string folder in folders)
             {
