@@ -171,15 +171,21 @@ namespace EvnoTec.ZaldeLix.EditorInput
 
         public PromptDoubleResult GetDouble(PromptDoubleOptions options)
         {
-            return GetNumber(options, options.UseDefaultValue, options.DefaultValue, 1.0);
+            return GetNumber(options, options.DefaultValue, 1.0);
         }
 
         // Degrees typed, radians returned.
         public PromptDoubleResult GetAngle(PromptAngleOptions options)
         {
+            return GetNumber(options, options.DefaultValue, Math.PI / 180);
+        }
+
+        // A number as typed, times factor; the default is shown divided by factor.
+        private PromptDoubleResult GetNumber(PromptNumericalOptions options, double defaultValue, double factor)
+        {
             string message = options.FullMessage;
             if (options.UseDefaultValue)
-                message = message.TrimEnd() + " <" + (options.DefaultValue * 180 / Math.PI).ToString(CultureInfo.InvariantCulture) + ">: ";
+                message = message.TrimEnd().TrimEnd(':') + " <" + (defaultValue / factor).ToString(CultureInfo.InvariantCulture) + ">: ";
             while (true)
             {
                 string s = Ask(message);
@@ -188,42 +194,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
                 if (s.Length == 0)
                 {
                     if (options.UseDefaultValue)
-                        return new PromptDoubleResult(PromptStatus.OK, "", options.DefaultValue);
-                    if (options.AllowNone)
-                        return new PromptDoubleResult(PromptStatus.None, "", 0);
-                    continue;
-                }
-                Keyword k = options.Keywords.Match(s);
-                if (k != null)
-                    return new PromptDoubleResult(PromptStatus.Keyword, k.GlobalName, 0);
-                double d;
-                if (!double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, out d))
-                {
-                    WriteMessage("\nRequires valid numeric angle or second point.\n");
-                    continue;
-                }
-                if (d == 0 && !options.AllowZero)
-                {
-                    WriteMessage("\nValue must be nonzero.\n");
-                    continue;
-                }
-                return new PromptDoubleResult(PromptStatus.OK, "", d * Math.PI / 180);
-            }
-        }
-
-        private PromptDoubleResult GetNumber(PromptNumericalOptions options, bool useDefault, double defaultValue, double factor)
-        {
-            string message = options.FullMessage;
-            if (useDefault)
-                message = message.TrimEnd().TrimEnd(':') + " <" + defaultValue.ToString(CultureInfo.InvariantCulture) + ">: ";
-            while (true)
-            {
-                string s = Ask(message);
-                if (s == null)
-                    return new PromptDoubleResult(PromptStatus.Cancel, "", 0);
-                if (s.Length == 0)
-                {
-                    if (useDefault)
                         return new PromptDoubleResult(PromptStatus.OK, "", defaultValue);
                     if (options.AllowNone)
                         return new PromptDoubleResult(PromptStatus.None, "", 0);

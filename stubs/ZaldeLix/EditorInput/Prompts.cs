@@ -169,20 +169,11 @@ namespace EvnoTec.ZaldeLix.EditorInput
     }
 
     // Angles are typed in degrees and returned in radians.
-    public partial class PromptAngleOptions : PromptOptions
+    public partial class PromptAngleOptions : PromptNumericalOptions
     {
         private double m_default;
 
-        public PromptAngleOptions(string message) : base(message)
-        {
-            AllowZero = true;
-        }
-
-        public bool AllowNone { get; set; }
-        public bool AllowZero { get; set; }
-        public bool UseBasePoint { get; set; }
-        public Point3d BasePoint { get; set; }
-        public bool UseDefaultValue { get; set; }
+        public PromptAngleOptions(string message) : base(message) { }
 
         public double DefaultValue
         {
