@@ -13,9 +13,25 @@ namespace ZwRibbonBase
     }
 
     /// <summary>
+    /// The ribbon as the host holds it. The host calls the ribbon's own public members; none is called
+    /// through this interface.
+    /// </summary>
+    public interface IRibbonUI
+    {
+    }
+
+    /// <summary>
+    /// A node of the customisation tree as the ribbon names it where it only passes the node on;
+    /// every INode is one.
+    /// </summary>
+    public interface ZwNodeBase
+    {
+    }
+
+    /// <summary>
     /// A node of the customisation tree.
     /// </summary>
-    public interface INode
+    public interface INode : ZwNodeBase
     {
         void SetData(object data);
         object GetData();

@@ -230,4 +230,22 @@ namespace ZwRibbonBase
         N_COMMAND_ISREDOAVAILABLE = 9001,
         N_COMMAND_ISUNDOAVAILABLE = 9002,
     }
+
+    /// <summary>
+    /// Workspace notifications of the ribbon, sent on the bus cast to MsgType. Where one stands for a
+    /// message the ribbon also sends under its MsgType name (same action, same payload), it holds that value.
+    /// </summary>
+    public enum MSG_ID
+    {
+        // after the workspace settings were saved (the settings dialog sends AC_PC_RIBBON_WS_SET there)
+        IDMSG_UIEDIT = MsgType.AC_PC_RIBBON_WS_SET,
+        // after the workspaces changed: the tree is refreshed
+        IDMSG_UIREACTOR = MsgType.AC_PC_RIBBON_UPDATE_TREE,
+        // "save workspace as", handed on with "CUI" as the CUI editor request is
+        IDMSG_WSSAVEAS = MsgType.AC_PC_IS_HAVING_DOCUMENT,
+        // a switch to the workspace that is current already
+        IDMSG_REPEATWORKSPACE = 12001,
+        // the subscribers to be told after a CUI file was read
+        IDMSG_INITAFTERREADCUIFILE = 12002,
+    }
 }

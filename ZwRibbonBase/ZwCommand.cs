@@ -93,13 +93,13 @@ namespace ZwRibbonControlsLibrary
     }
 }
 
-namespace ZwRibbonEventDispatcher
+namespace ZwRibbonBase
 {
     /// <summary>
-    /// The command of a ribbon menu item: clicking it flips IsChecked and runs CommandText at the host's
-    /// command line, or, with no text, sends CommandID on the ribbon's message bus.
+    /// A WPF command of the ribbon and the CUI editor's menus: what it runs (CommandText, or CommandID
+    /// for a message), its caption and its check state. Execute is the command's own.
     /// </summary>
-    public class ZwCommandRibbonMenuItem : System.Windows.Input.ICommand
+    public abstract class RibbonCommand : System.Windows.Input.ICommand
     {
         public string CommandText { get; set; }
         public string CommandName { get; set; }
@@ -108,17 +108,29 @@ namespace ZwRibbonEventDispatcher
 
         public event EventHandler CanExecuteChanged;
 
+        public virtual bool CanExecute(object parameter)
+        {
+            return true;
+        }
+
+        public abstract void Execute(object parameter);
+    }
+}
+
+namespace ZwRibbonEventDispatcher
+{
+    /// <summary>
+    /// The command of a ribbon menu item: clicking it flips IsChecked and runs CommandText at the host's
+    /// command line, or, with no text, sends CommandID on the ribbon's message bus.
+    /// </summary>
+    public class ZwCommandRibbonMenuItem : ZwRibbonBase.RibbonCommand
+    {
         public static ZwCommandRibbonMenuItem CreateCommand()
         {
             return new ZwCommandRibbonMenuItem();
         }
 
-        public bool CanExecute(object parameter)
-        {
-            return true;
-        }
-
-        public void Execute(object parameter)
+        public override void Execute(object parameter)
         {
             IsChecked = !IsChecked;
             if (!string.IsNullOrEmpty(CommandText))

@@ -208,6 +208,17 @@ namespace ZwRibbonBase
         public ZwToolTip ToolTip = new ZwToolTip();
     }
 
+    /// <summary>
+    /// The command of a custom ribbon control (layer combo, colour combo, ...): its control id, how it
+    /// shows and its width.
+    /// </summary>
+    public class ZwCustomMacro : ZwMacro
+    {
+        public string Id = string.Empty;
+        public string DisplayMode = string.Empty;
+        public int MinWidth;
+    }
+
     public class ZwMenuMacro : ZwCUIObjectBase
     {
         public string UID = string.Empty;

@@ -27,6 +27,7 @@ namespace ZwRibbonBase
             "ZWRC_VPDOUBLEH", "ZWRC_VPDOUBLEV", "ZWRC_VPFOUREQ", "ZWRC_VPONE", "ZWRC_VPTHREEB", "ZWRC_VPTHREEH",
             "ZWRC_VPTHREEL", "ZWRC_VPTHREER", "ZWRC_VPTHREET", "ZWRC_VPTHREEV",
             "_2d_LineFrame", "_3d_LineFrame", "_3d_Hide", "Flat", "Grouraud", "Flat_Edges", "Gouraud_Edge",
+            "ZWRIBBON_16_Restore",
         };
 
         private readonly ResourceManager m_Strings = new ResourceManager("ZwRibbonBase.Strings", typeof(ZwResourceCenter).Assembly);
@@ -71,6 +72,16 @@ namespace ZwRibbonBase
             System.Drawing.Bitmap sized = new System.Drawing.Bitmap(bmp, size);
             bmp.Dispose();
             return sized;
+        }
+
+        /// <summary>
+        /// The names of the images this centre serves, in name order.
+        /// </summary>
+        internal static List<string> GetImageNames()
+        {
+            List<string> names = new List<string>(m_ImageNames);
+            names.Sort(StringComparer.OrdinalIgnoreCase);
+            return names;
         }
 
         private static byte[] GetImageData(string sName)
