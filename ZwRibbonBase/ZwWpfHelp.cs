@@ -102,10 +102,12 @@ namespace ZwRibbonBase
         /// </summary>
         public static EnumCmdButtonStyle String2ButtonStyle(string sStyle)
         {
-            EnumCmdButtonStyle eStyle;
-            if (string.IsNullOrEmpty(sStyle) || !Enum.TryParse(sStyle.Trim(), true, out eStyle) || !Enum.IsDefined(typeof(EnumCmdButtonStyle), eStyle))
-                return EnumCmdButtonStyle.LargeWithText;
-            return eStyle;
+            foreach (EnumCmdButtonStyle eStyle in Enum.GetValues(typeof(EnumCmdButtonStyle)))
+            {
+                if (string.Compare(sStyle, eStyle.ToString(), true) == 0)
+                    return eStyle;
+            }
+            return EnumCmdButtonStyle.LargeWithText;
         }
     }
 
