@@ -21,8 +21,44 @@ namespace ZwRibbonBase
     /// </summary>
     public class ZwPropertyInfo
     {
-        /// <summary>property name → resource id of its caption</summary>
-        public static Dictionary<string, string> G_ProString_Map = new Dictionary<string, string>();
+        /// <summary>
+        /// property name → resource id of its caption: the properties the property grid shows, in its order
+        /// </summary>
+        public static Dictionary<string, string> G_ProString_Map = new Dictionary<string, string>()
+        {
+            { "Name", "ID_RBPROP_Name" },
+            { "Text", "ID_RBPROP_Text" },
+            { "Command", "ID_RBPROP_Command" },
+            { "HelpString", "ID_RBPROP_HelpString" },
+            { "SmallImage", "ID_RBPROP_SmallImage" },
+            { "LargeImage", "ID_RBPROP_LargeImage" },
+            { "Id", "ID_RBPROP_Id" },
+            { "MenuMacroID", "ID_RBPROP_MenuMacroID" },
+            { "CommandID", "ID_RBPROP_CommandID" },
+            { "PanelId", "ID_RBPROP_PanelId" },
+            { "ButtonStyle", "ID_RBPROP_ButtonStyle" },
+            { "SeparatorStyle", "ID_RBPROP_SeparatorStyle" },
+            { "DisplayMode", "ID_RBPROP_DisplayMode" },
+            { "MinWidth", "ID_RBPROP_MinWidth" },
+            { "Behavior", "ID_RBPROP_Behavior" },
+            { "ListStyle", "ID_RBPROP_ListStyle" },
+            { "Grouping", "ID_RBPROP_Grouping" },
+            { "DisplayType", "ID_RBPROP_DisplayType" },
+            { "ResizeStyle", "ID_RBPROP_ResizeStyle" },
+            { "KeyTip", "ID_RBPROP_KeyTip" },
+            { "Alias", "ID_RBPROP_Alias" },
+            { "Rule", "ID_RBPROP_Rule" },
+            { "Tabs", "ID_RBPROP_Tabs" },
+            { "DefaultWorkspace", "ID_RBPROP_DefaultWorkspace" },
+            { "StartOn", "ID_RBPROP_StartOn" },
+            { "MenuBar", "ID_RBPROP_MenuBar" },
+            { "StatusBar", "ID_RBPROP_StatusBar" },
+            { "ScrollBars", "ID_RBPROP_ScrollBars" },
+            { "ScreenMenus", "ID_RBPROP_ScreenMenus" },
+            { "NavigationBar", "ID_RBPROP_NavigationBar" },
+            { "LayoutModelTabs", "ID_RBPROP_LayoutModelTabs" },
+            { "UID", "ID_RBPROP_UID" },
+        };
 
         public object value;
         public string sName;
@@ -50,11 +86,20 @@ namespace ZwRibbonBase
         }
 
         /// <summary>
-        /// Sets the public field or property called sName, converting the value to its type.
+        /// Sets the public field or property called sName, converting the value to its type; a name
+        /// (NameInfo) takes the value as its text.
         /// </summary>
         public virtual void UpdateField(string sName, object value)
         {
             FieldInfo field = GetType().GetField(sName, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase);
+            if (field != null && field.FieldType == typeof(NameInfo))
+            {
+                NameInfo name = field.GetValue(this) as NameInfo;
+                if (name == null)
+                    field.SetValue(this, name = new NameInfo());
+                name.sText = value == null ? string.Empty : value.ToString();
+                return;
+            }
             if (field != null)
             {
                 field.SetValue(this, ConvertTo(value, field.FieldType));
@@ -66,20 +111,42 @@ namespace ZwRibbonBase
         }
 
         /// <summary>
-        /// The public fields of plain value (string, number, bool) as properties.
+        /// The public text fields (a string, or a name by its text) that the property grid shows
+        /// (ZwPropertyInfo.G_ProString_Map), in the grid's order.
         /// </summary>
         public virtual ZwObjectPropertes GetProperties()
         {
-            ZwObjectPropertes props = new ZwObjectPropertes();
+            Dictionary<string, object> values = new Dictionary<string, object>();
             foreach (FieldInfo field in GetType().GetFields(BindingFlags.Public | BindingFlags.Instance))
             {
-                if (field.FieldType != typeof(string) && !field.FieldType.IsPrimitive && !field.FieldType.IsEnum)
+                if (field.FieldType == typeof(string))
+                    values[field.Name] = field.GetValue(this);
+                else if (field.FieldType == typeof(NameInfo) && field.GetValue(this) != null)
+                    values[field.Name] = (field.GetValue(this) as NameInfo).sText;
+            }
+            return ToProperties(values);
+        }
+
+        /// <summary>
+        /// The named values the property grid shows, in its order: UID and MenuMacroID read only,
+        /// ButtonStyle and SeparatorStyle chosen from a list.
+        /// </summary>
+        protected static ZwObjectPropertes ToProperties(IDictionary<string, object> values)
+        {
+            ZwObjectPropertes props = new ZwObjectPropertes();
+            foreach (string sName in ZwPropertyInfo.G_ProString_Map.Keys)
+            {
+                object value;
+                if (!values.TryGetValue(sName, out value))
                     continue;
                 ZwPropertyInfo info = new ZwPropertyInfo();
-                info.sName = field.Name;
-                info.value = field.GetValue(this);
-                info.eProperty = field.Name == "UID" ? EnumPropertyType.ReadOnly : EnumPropertyType.Normal;
-                props.m_properties[field.Name] = info;
+                info.sName = sName;
+                info.value = value;
+                if (sName == "UID" || sName == "MenuMacroID")
+                    info.eProperty = EnumPropertyType.ReadOnly;
+                else if (sName == "ButtonStyle" || sName == "SeparatorStyle")
+                    info.eProperty = EnumPropertyType.PT_COMBO;
+                props.m_properties[sName] = info;
             }
             return props;
         }
@@ -238,6 +305,47 @@ namespace ZwRibbonBase
             }
         }
 
+        /// <summary>
+        /// The command's name, description, macro and images.
+        /// </summary>
+        public override ZwObjectPropertes GetProperties()
+        {
+            Dictionary<string, object> values = new Dictionary<string, object>();
+            values["Name"] = Macro.Name.sText;
+            values["HelpString"] = Macro.HelpString.sText;
+            values["Command"] = Macro.Command;
+            values["SmallImage"] = Macro.sSmallImage;
+            values["LargeImage"] = Macro.sLargeImage;
+            values["UID"] = UID;
+            return ToProperties(values);
+        }
+
+        public override void UpdateField(string sName, object value)
+        {
+            string sValue = value == null ? string.Empty : value.ToString();
+            switch (sName)
+            {
+                case "Name":
+                    Macro.Name.sText = sValue;
+                    break;
+                case "HelpString":
+                    Macro.HelpString.sText = sValue;
+                    break;
+                case "Command":
+                    Macro.Command = sValue;
+                    break;
+                case "SmallImage":
+                    Macro.sSmallImage = sValue;
+                    break;
+                case "LargeImage":
+                    Macro.sLargeImage = sValue;
+                    break;
+                default:
+                    base.UpdateField(sName, value);
+                    break;
+            }
+        }
+
         public override string ToString()
         {
             return Macro.Name.sText;
@@ -286,6 +394,22 @@ namespace ZwRibbonBase
         {
             if (bNewUID)
                 Attrs["UID"] = NewUID();
+        }
+
+        /// <summary>
+        /// The element's attributes.
+        /// </summary>
+        public override ZwObjectPropertes GetProperties()
+        {
+            return ToProperties(Attrs);
+        }
+
+        /// <summary>
+        /// Sets the attribute called sName.
+        /// </summary>
+        public override void UpdateField(string sName, object value)
+        {
+            Attrs[sName] = value == null ? string.Empty : value.ToString();
         }
 
         public override string ToString()
@@ -486,6 +610,20 @@ namespace ZwRibbonBase
         public ZwQuickAccessToolbarStandardItem2(bool bNewUID)
             : base(bNewUID)
         {
+        }
+
+        /// <summary>
+        /// The name of the item is the text of its control.
+        /// </summary>
+        public override void UpdateField(string sName, object value)
+        {
+            if (sName != "Name")
+            {
+                base.UpdateField(sName, value);
+                return;
+            }
+            element.UpdateField("Text", value);
+            showName = value == null ? string.Empty : value.ToString();
         }
     }
 
