@@ -43,6 +43,27 @@ namespace ZwRibbonBase
         UpDateLWUnits = 2015003,
         UpdataLWDisplayState = 2015004,
 
+        // messages of the CUI editor's panes, matched by the range the property pane registers
+        // (2001000-2001079)
+        Msg_CUIList_RefreshButtonPic = 2001001,
+        Msg_Command_MouseLeave = 2001002,
+        Msg_DoCmd_CUIPreView_ElementChange = 2001003,
+        Msg_DoCmd_FileSelectDlg = 2001004,
+        Msg_DoCmd_Get_MenuMacro_ByID = 2001005,
+        Msg_DoCmd_ListBoxSelectsChange = 2001006,
+        Msg_DoCmd_Property_Refresh = 2001007,
+        Msg_DoCmd_Property_Reload = 2001008,
+        Msg_DoCmd_UpdateIconList = 2001009,
+        Msg_DoCmd_UpdatePreView = 2001010,
+        Msg_From_CustomProperty_ToolBar = 2001011,
+        Msg_From_ProFunc_UpdateFile = 2001012,
+        Msg_LibraryRemoveMacro = 2001013,
+        Msg_ReleaseLibraryCopy = 2001014,
+        Msg_Reset_CUS_Extends = 2001015,
+        Msg_RunMenuMacro = 2001016,
+        Msg_TabPanelOperatorSetup = 2001017,
+        Msg_ToolBar_CommandChanged = 2001018,
+
         // ribbon, document and CUI editor messages
         AC_COMMAND_ACTIVATE_END = 10001,
         AC_COMMAND_SHOW_SETTINGS,
@@ -103,24 +124,6 @@ namespace ZwRibbonBase
         MsgNewUI_PanelsRename,
         MsgNewWorkSpaceIsomExpanded,
         MsgRibbonUpDownChanged,
-        Msg_CUIList_RefreshButtonPic,
-        Msg_Command_MouseLeave,
-        Msg_DoCmd_CUIPreView_ElementChange,
-        Msg_DoCmd_FileSelectDlg,
-        Msg_DoCmd_Get_MenuMacro_ByID,
-        Msg_DoCmd_ListBoxSelectsChange,
-        Msg_DoCmd_Property_Refresh,
-        Msg_DoCmd_Property_Reload,
-        Msg_DoCmd_UpdateIconList,
-        Msg_DoCmd_UpdatePreView,
-        Msg_From_CustomProperty_ToolBar,
-        Msg_From_ProFunc_UpdateFile,
-        Msg_LibraryRemoveMacro,
-        Msg_ReleaseLibraryCopy,
-        Msg_Reset_CUS_Extends,
-        Msg_RunMenuMacro,
-        Msg_TabPanelOperatorSetup,
-        Msg_ToolBar_CommandChanged,
         NEWTABADDED,
         NEWWORKSPACEADDED,
         NeedToLocationItem1,
@@ -164,12 +167,10 @@ namespace ZwRibbonBase
         WorkSpaceTabPanelsInit,
         WorkSpaceUnInstall,
         ID_MSG_ChangeCurWorkSpace,
-        ID_MSG_ChangeDefaultWorkSpace,
         ID_MSG_ChangeItem,
         ID_MSG_ChangeNode,
         ID_MSG_DELETEITEM,
         ID_MSG_GetCtrlImage,
-        ID_MSG_GetCtrlMacro,
         ID_MSG_RESET_CUISUCCESS,
         ID_MSG_SetItemSmallImage,
         MSG_SET_SPLITBUTTON_ARROW,
@@ -203,6 +204,9 @@ namespace ZwRibbonBase
         MsgShowCUIEditor = AC_PC_IS_HAVING_DOCUMENT,
         MsgSelectWorkSpace = AC_COMMAND_SHOW_SETTINGS,
         RENAMECOMMAND = SubNodeItemRename,
+        // the CUI file answers a command asked for by its id (the property pane's request) with the command
+        ID_MSG_ChangeDefaultWorkSpace = Msg_DoCmd_Get_MenuMacro_ByID,
+        ID_MSG_GetCtrlMacro = Msg_ToolBar_CommandChanged,
         UpdateLayerListContent = Msg02002001,
         UpdateLayerListCurSel = Msg02002002,
         UpdateLayerListSelection = Msg02002103,
@@ -229,5 +233,23 @@ namespace ZwRibbonBase
     {
         N_COMMAND_ISREDOAVAILABLE = 9001,
         N_COMMAND_ISUNDOAVAILABLE = 9002,
+    }
+
+    /// <summary>
+    /// Workspace notifications of the ribbon, sent on the bus cast to MsgType. Where one stands for a
+    /// message the ribbon also sends under its MsgType name (same action, same payload), it holds that value.
+    /// </summary>
+    public enum MSG_ID
+    {
+        // after the workspace settings were saved (the settings dialog sends AC_PC_RIBBON_WS_SET there)
+        IDMSG_UIEDIT = MsgType.AC_PC_RIBBON_WS_SET,
+        // after the workspaces changed: the tree is refreshed
+        IDMSG_UIREACTOR = MsgType.AC_PC_RIBBON_UPDATE_TREE,
+        // "save workspace as", handed on with "CUI" as the CUI editor request is
+        IDMSG_WSSAVEAS = MsgType.AC_PC_IS_HAVING_DOCUMENT,
+        // a switch to the workspace that is current already
+        IDMSG_REPEATWORKSPACE = 12001,
+        // the subscribers to be told after a CUI file was read
+        IDMSG_INITAFTERREADCUIFILE = 12002,
     }
 }
