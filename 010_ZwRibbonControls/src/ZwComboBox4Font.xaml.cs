@@ -8,7 +8,6 @@ using ZwRibbonBase;
 using GarreBex;
 
 
-using ZwManaged.CAD.DatabaseServices;
 
 
 

@@ -3,7 +3,6 @@ using System.Text;
 using System.Windows;
 using System.Windows.Controls;
 
-using ZwManaged.CAD.DatabaseServices;
 
 using ZwRibbonBase;
 using GarreBex;
