@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class About : PlainDialog
+    {
+        public About()
+        {
+            InitializeComponent();
+        }
+    }
+}

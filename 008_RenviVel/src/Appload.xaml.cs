@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Appload : PlainDialog
+    {
+        public Appload()
+        {
+            InitializeComponent();
+        }
+    }
+}

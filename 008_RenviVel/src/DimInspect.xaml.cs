@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class DimInspect : PlainDialog
+    {
+        public DimInspect()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class DimStyle : PlainDialog
+    {
+        public DimStyle()
+        {
+            InitializeComponent();
+        }
+    }
+}

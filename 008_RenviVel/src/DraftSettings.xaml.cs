@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class DraftSettings : PlainDialog
+    {
+        public DraftSettings()
+        {
+            InitializeComponent();
+        }
+    }
+}

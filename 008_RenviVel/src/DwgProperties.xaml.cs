@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class DwgProperties : PlainDialog
+    {
+        public DwgProperties()
+        {
+            InitializeComponent();
+        }
+    }
+}

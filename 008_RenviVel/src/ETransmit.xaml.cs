@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class ETransmit : PlainDialog
+    {
+        public ETransmit()
+        {
+            InitializeComponent();
+        }
+    }
+}

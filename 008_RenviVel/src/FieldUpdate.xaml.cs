@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class FieldUpdate : PlainDialog
+    {
+        public FieldUpdate()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Find : PlainDialog
+    {
+        public Find()
+        {
+            InitializeComponent();
+        }
+    }
+}

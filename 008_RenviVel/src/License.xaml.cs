@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class License : PlainDialog
+    {
+        public License()
+        {
+            InitializeComponent();
+        }
+    }
+}

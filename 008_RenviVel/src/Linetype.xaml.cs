@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Linetype : PlainDialog
+    {
+        public Linetype()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Lineweight : PlainDialog
+    {
+        public Lineweight()
+        {
+            InitializeComponent();
+        }
+    }
+}

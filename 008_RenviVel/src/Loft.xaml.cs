@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Loft : PlainDialog
+    {
+        public Loft()
+        {
+            InitializeComponent();
+        }
+    }
+}

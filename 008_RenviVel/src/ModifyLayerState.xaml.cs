@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class ModifyLayerState : PlainDialog
+    {
+        public ModifyLayerState()
+        {
+            InitializeComponent();
+        }
+    }
+}

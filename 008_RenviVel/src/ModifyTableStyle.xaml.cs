@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class ModifyTableStyle : PlainDialog
+    {
+        public ModifyTableStyle()
+        {
+            InitializeComponent();
+        }
+    }
+}

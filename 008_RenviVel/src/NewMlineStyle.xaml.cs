@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class NewMlineStyle : PlainDialog
+    {
+        public NewMlineStyle()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class PointStyle : PlainDialog
+    {
+        public PointStyle()
+        {
+            InitializeComponent();
+        }
+    }
+}

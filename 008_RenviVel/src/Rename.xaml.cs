@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Rename : PlainDialog
+    {
+        public Rename()
+        {
+            InitializeComponent();
+        }
+    }
+}

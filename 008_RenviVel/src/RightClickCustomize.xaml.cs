@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class RightClickCustomize : PlainDialog
+    {
+        public RightClickCustomize()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Table : PlainDialog
+    {
+        public Table()
+        {
+            InitializeComponent();
+        }
+    }
+}

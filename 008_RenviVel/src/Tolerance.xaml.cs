@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class Tolerance : PlainDialog
+    {
+        public Tolerance()
+        {
+            InitializeComponent();
+        }
+    }
+}

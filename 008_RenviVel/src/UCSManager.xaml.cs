@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class UCSManager : PlainDialog
+    {
+        public UCSManager()
+        {
+            InitializeComponent();
+        }
+    }
+}

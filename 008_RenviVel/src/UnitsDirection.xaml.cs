@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class UnitsDirection : PlainDialog
+    {
+        public UnitsDirection()
+        {
+            InitializeComponent();
+        }
+    }
+}

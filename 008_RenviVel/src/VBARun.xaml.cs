@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class VBARun : PlainDialog
+    {
+        public VBARun()
+        {
+            InitializeComponent();
+        }
+    }
+}

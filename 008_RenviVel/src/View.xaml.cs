@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class View : PlainDialog
+    {
+        public View()
+        {
+            InitializeComponent();
+        }
+    }
+}

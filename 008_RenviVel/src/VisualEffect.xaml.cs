@@ -1,0 +1,10 @@
+namespace RenviVel
+{
+    public partial class VisualEffect : PlainDialog
+    {
+        public VisualEffect()
+        {
+            InitializeComponent();
+        }
+    }
+}
