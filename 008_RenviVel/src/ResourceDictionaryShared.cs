@@ -55,7 +55,7 @@ namespace RenviVel
 
         private static void Filter(TextBox tb, TextChangedEventArgs e, bool valid, bool transient, string fallback)
         {
-            InputState state = m_States.GetOrCreateValue(tb);
+            InputState state = m_States.GetValue(tb, key => new InputState());
             state.Fallback = fallback;
             if (valid || transient)
             {
