@@ -415,6 +415,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             DimStyleTableRecord dimStandard = new DimStyleTableRecord();
             dimStandard.Name = "Standard";
             SetVarQuietly("DIMSTYLE", ((DimStyleTable)Find(m_dimStyleTableId.Value)).Add(dimStandard));
+            AddStandardStyles();
             RegAppTableRecord acad = new RegAppTableRecord();
             acad.Name = "ACAD";
             ((RegAppTable)Find(m_regAppTableId.Value)).Add(acad);
