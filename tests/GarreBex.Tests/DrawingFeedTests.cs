@@ -291,6 +291,28 @@ namespace GarreBex.Tests
         }
 
         [Fact]
+        public void ChangedRecordsAndSpaceSwitchBecomeRefreshMessages()
+        {
+            Idle();
+            Idle();
+            using (Transaction tr = Db.TransactionManager.StartTransaction())
+            {
+                ((LayerTableRecord)tr.GetObject(Db.Clayer, OpenMode.ForWrite)).IsLocked = true;
+                tr.Commit();
+            }
+            Assert.Equal(Ids(MsgType.UpdateLayercontent, MsgType.UpdateColorComboBx, MsgType.UpdateLWWithCurLW, MsgType.UpdataLinetypeList), Idle());
+            using (Transaction tr = Db.TransactionManager.StartTransaction())
+            {
+                ((DBDictionary)tr.GetObject(Db.TableStyleDictionaryId, OpenMode.ForWrite)).SetAt("Parts", new TableStyle());
+                tr.Commit();
+            }
+            Assert.Equal(Ids(MsgType.InitTableStyleInfo), Idle());
+            Application.SetSystemVariable("TILEMODE", 0);
+            Assert.Equal(Ids(MsgType.UpdateVisualState, MsgType.UpdateUCSInfoResult, MsgType.RefreshViewInfo, MsgType.UpdateLayerListCurSel,
+                MsgType.UpdateVpLayerListContent, MsgType.Color_RefreshForModelSwitch, MsgType.RefreshViewportInfo), Idle());
+        }
+
+        [Fact]
         public void SetterThatFailsOnOneSelectedObjectLeavesTheDrawingAsItWas()
         {
             ObjectId kept = Add(new Line()), erased = Add(new Line());

@@ -94,6 +94,7 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
                 case "UCSXDIR": return db.Ucsxdir;
                 case "UCSYDIR": return db.Ucsydir;
                 case "UCSNAME": return RecordName(db.UcsName);
+                case "WORLDUCS": return (short)(db.Ucsorg.IsEqualTo(Point3d.Origin) && db.Ucsxdir == Vector3d.XAxis && db.Ucsydir == Vector3d.YAxis ? 1 : 0);
                 case "MEASUREMENT": return (short)db.Measurement;
                 case "LWDISPLAY": return (short)(db.LineWeightDisplay ? 1 : 0);
                 case "CTABLESTYLE": return DictionaryName(db, db.TableStyleDictionaryId, db.Tablestyle);

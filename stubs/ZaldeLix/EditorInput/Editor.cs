@@ -52,7 +52,8 @@ namespace EvnoTec.ZaldeLix.EditorInput
 
         public ViewTableRecord GetCurrentView()
         {
-            ViewTableRecord view = new ViewTableRecord();
+            // The current view is unnamed.
+            ViewTableRecord view = new ViewTableRecord { Name = "" };
             ViewportTableRecord vp = CurrentViewportObjectId.IsValid ? m_doc.Database.Find(CurrentViewportObjectId.Value) as ViewportTableRecord : null;
             if (vp != null)
             {
