@@ -46,15 +46,20 @@ namespace EvnoTec.ZaldeLix.Runtime
             object target = null;
             if (!method.IsStatic && !m_Instances.TryGetValue(method.DeclaringType, out target))
                 m_Instances[method.DeclaringType] = target = Activator.CreateInstance(method.DeclaringType, true);
-            // The active document hears the command start and end.
+            // The active document hears the command start and end (or its cancelling at a prompt).
             ApplicationServices.Document doc = ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             string commandName = name.Trim();
             if (doc != null)
+            {
+                doc.m_promptCancelled = false;
                 doc.OnCommandWillStart(commandName);
+            }
             try
             {
                 method.Invoke(target, null);
-                if (doc != null)
+                if (doc != null && doc.m_promptCancelled)
+                    doc.OnCommandCancelled(commandName);
+                else if (doc != null)
                     doc.OnCommandEnded(commandName);
             }
             catch (TargetInvocationException e)

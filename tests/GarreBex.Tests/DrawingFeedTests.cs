@@ -47,6 +47,12 @@ namespace GarreBex.Tests
         [CommandMethod("FEEDTEST", "FEEDTEST", CommandFlags.Modal)]
         public static void FeedTest() { }
 
+        [CommandMethod("FEEDTEST", "FEEDPROMPT", CommandFlags.Modal)]
+        public static void FeedPrompt()
+        {
+            Application.DocumentManager.MdiActiveDocument.Editor.GetString("Name: ");
+        }
+
         private Database Db { get { return m_doc.Database; } }
 
         // The messages of one idle, but those every idle sends (as numbers: several ids have two names).
@@ -257,13 +263,20 @@ namespace GarreBex.Tests
             CommandLine.Register(typeof(DrawingFeedTests).Assembly);
             Assert.DoesNotContain((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
 
-            Application.SendCommandString("FEEDTEST");
-            Assert.Contains((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
-            undo.SetUndoEnabled(true);
-            Assert.DoesNotContain((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
-            Assert.Equal(new[] { "FEEDTEST" }, undo.GetUndoHistory());
-            Assert.Empty(undo.GetRedoHistory());
-            undo.SetUndoEnabled(false);
+            try
+            {
+                Application.SendCommandString("FEEDTEST");
+                Assert.Contains((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
+                undo.SetUndoEnabled(true);
+                Assert.DoesNotContain((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
+                Application.SendCommandString("FEEDPROMPT *Cancel*");
+                Assert.Equal(new[] { "FEEDTEST" }, undo.GetUndoHistory());
+                Assert.Empty(undo.GetRedoHistory());
+            }
+            finally
+            {
+                undo.SetUndoEnabled(false);
+            }
         }
 
         [Fact]

@@ -110,6 +110,7 @@ namespace EvnoTec.ZaldeLix.EditorInput
             if (line == null || line.Trim().Equals("*Cancel*", StringComparison.OrdinalIgnoreCase))
             {
                 Console.Out.WriteLine("*Cancel*");
+                m_doc.m_promptCancelled = true;
                 return null;
             }
             return line.Trim();
