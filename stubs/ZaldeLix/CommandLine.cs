@@ -71,11 +71,12 @@ namespace EvnoTec.ZaldeLix.Runtime
             return true;
         }
 
-        // Prompts "Command:" and runs what is read, until QUIT or the end of the input.
+        // Prompts "Command:" and runs what is read, until QUIT or the end of the input. Waiting at the prompt, the host is idle.
         public static void Loop(TextReader input, TextWriter output)
         {
             while (true)
             {
+                ApplicationServices.Application.RaiseIdle();
                 output.Write("Command: ");
                 output.Flush();
                 string line = input.ReadLine();
