@@ -52,7 +52,8 @@ namespace EvnoTec.ZaldeLix.EditorInput
 
         public ViewTableRecord GetCurrentView()
         {
-            ViewTableRecord view = new ViewTableRecord();
+            // The current view is unnamed.
+            ViewTableRecord view = new ViewTableRecord { Name = "" };
             ViewportTableRecord vp = CurrentViewportObjectId.IsValid ? m_doc.Database.Find(CurrentViewportObjectId.Value) as ViewportTableRecord : null;
             if (vp != null)
             {
@@ -109,6 +110,7 @@ namespace EvnoTec.ZaldeLix.EditorInput
             if (line == null || line.Trim().Equals("*Cancel*", StringComparison.OrdinalIgnoreCase))
             {
                 Console.Out.WriteLine("*Cancel*");
+                m_doc.m_promptCancelled = true;
                 return null;
             }
             return line.Trim();
