@@ -623,12 +623,13 @@ namespace GarreBex
 
         public override INode Clone()
         {
-            ZwRibbonPanelSourceReference pRef = (m_data as ZwRibbonPanelSourceReference).Clone();
+            ZwRibbonTabSource pTabSource = this.ParentNode().GetData() as ZwRibbonTabSource;
+            ZwRibbonPanelSourceReference pRef = pTabSource.pPanels.Find(s => string.Compare(s.PanelId, (m_data as ZwRibbonPanelSource).UID, true) == 0).Clone();
+            pRef.UID = System.Guid.NewGuid().ToString("N");
 
             ZwTabGroupNode newNode = new ZwTabGroupNode(m_pFile);
-            newNode.SetData(pRef);
+            newNode.SetData(m_data);
 
-            ZwRibbonTabSource pTabSource = this.ParentNode().GetData() as ZwRibbonTabSource;
             pTabSource.pPanels.Add(pRef);
             return newNode;
         }

@@ -19,7 +19,7 @@ namespace GarreBex
             INode next = new ZwSubRowNode(this.m_pFile);
             next.SetData(clone);
             ZwMenuItemNode item;
-            foreach (ZwRibbonElement e in ((clone.data as ZwRibbonRowNodeData).data as ZwRibbonElement).SubElements)
+            foreach (ZwRibbonElement e in (clone.data as ZwRibbonElement).SubElements)
             {
                 item = new ZwMenuItemNode(this.m_pFile);
                 item.SetData(e);

@@ -96,5 +96,34 @@ namespace GarreBex.Tests
             Assert.True(reloaded.Load(main));
             Assert.Equal(new[] { true, false }, reloaded.m_WorkSpaceConfig.Select(c => c.bMyWorkspace));
         }
+
+        [Fact]
+        public void CopiedTabPanelAndSubRowJoinTheirTabAndSubPanel()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "CloneSample")));
+            ZwRibbonNode ribbon = Child<ZwRibbonNode>(new ZwRootNode(file));
+
+            // a panel of a tab copied: the tab refers to the panel once more, under a reference of its own
+            ZwRibbonTabNode home = (ZwRibbonTabNode)Child<ZwTabRootNode>(ribbon).GetSubNode()[0];
+            ZwTabGroupNode draw = (ZwTabGroupNode)home.GetSubNode()[0];
+            INode copy = draw.Clone();
+            Assert.Same(draw.GetData(), copy.GetData());
+            ZwRibbonTabSource tab = (ZwRibbonTabSource)home.GetData();
+            Assert.Equal(new[] { "PNL_DRAW", "PNL_MODIFY", "PNL_DRAW" }, tab.pPanels.Select(p => p.PanelId));
+            Assert.NotEqual(tab.pPanels[0].UID, tab.pPanels[2].UID);
+
+            // a row of a sub-panel copied: a new row under the same sub-panel, with copies of its buttons
+            ZwRibbonGroupNode modify = (ZwRibbonGroupNode)Child<ZwGroupRootNode>(ribbon).GetSubNode()[1];
+            ZwSubPanelNode subPanel = Child<ZwSubPanelNode>(Child<ZwGroupRowNode>(modify));
+            ZwSubRowNode row = (ZwSubRowNode)subPanel.GetSubNode()[0];
+            INode rowCopy = row.Clone();
+            Assert.Same(subPanel, rowCopy.ParentNode());
+            ZwRibbonElement copied = (ZwRibbonElement)((ZwRibbonRowNodeData)rowCopy.GetData()).data;
+            ZwRibbonElement original = (ZwRibbonElement)((ZwRibbonRowNodeData)row.GetData()).data;
+            Assert.NotSame(original, copied);
+            Assert.Equal(new[] { "BTN_0004" }, copied.SubElements.Select(e => e.Attrs["UID"].ToString()));
+            Assert.Equal(copied.SubElements, rowCopy.GetSubNode().Select(n => n.GetData()));
+        }
     }
 }
