@@ -1,4 +1,6 @@
 using System.Windows;
+using System.Windows.Media;
+using System.Windows.Shapes;
 using ZwRibbonBase;
 
 namespace ZwRibbonControls
@@ -20,6 +22,17 @@ namespace ZwRibbonControls
         public ZwComboBox4Color()
         {
             InitializeComponent();
+        }
+
+        //色块: 颜色记录的字段不能绑定, 在此填充
+        private void Swatch_Loaded(object sender, RoutedEventArgs e)
+        {
+            Rectangle swatch = sender as Rectangle;
+            LayerMetaInfo info = swatch.DataContext as LayerMetaInfo;
+            if (info != null)
+            {
+                swatch.Fill = new SolidColorBrush(info.LayerColor);
+            }
         }
 
         private void Button_Click(object sender, RoutedEventArgs e)
