@@ -49,22 +49,10 @@ namespace ZwRibbonControls
             iMinRegMessage = iMin;
             iMaxRegMessage = iMax;
         }
-        public void GetRegMessage(out int iMin, out int iMax)
-        {
-            iMin = iMinRegMessage;
-            iMax = iMaxRegMessage;
-        }
 
         public void AddSubMessage(MsgType msg)
         {
             m_subMessages.Add(msg);
-        }
-        public List<MsgType> SubMessages
-        {
-            get
-            {
-                return this.m_subMessages;
-            }
         }
 
         public void UnRegMessage()
