@@ -108,7 +108,7 @@ namespace Spring.Http.Converters
         }
     }
 
-    /// <summary>Reads any response body as its bytes.</summary>
+    /// <summary>Reads any response body as its bytes; writes bytes as application/octet-stream.</summary>
     public class ByteArrayHttpMessageConverter : AbstractHttpMessageConverter
     {
         public ByteArrayHttpMessageConverter() : base(MediaType.ALL) { }
@@ -118,9 +118,20 @@ namespace Spring.Http.Converters
             return type == typeof(byte[]);
         }
 
+        protected override bool CanWriteType(Type type)
+        {
+            return type == typeof(byte[]);
+        }
+
         protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
         {
             return body;
+        }
+
+        protected override byte[] WriteInternal(object content, out string contentType)
+        {
+            contentType = MediaType.APPLICATION_OCTET_STREAM.ToString();
+            return (byte[])content;
         }
     }
 
@@ -184,7 +195,7 @@ namespace Spring.Http.Converters
 
 namespace Spring.Http.Converters.Json
 {
-    /// <summary>Reads JSON bodies into JSON values (through the mapper).</summary>
+    /// <summary>Reads JSON bodies into JSON values (through the mapper); writes JSON values as their text.</summary>
     public class SpringJsonHttpMessageConverter : AbstractHttpMessageConverter
     {
         private readonly JsonMapper m_mapper;
@@ -199,9 +210,20 @@ namespace Spring.Http.Converters.Json
             return m_mapper.CanDeserialize(type);
         }
 
+        protected override bool CanWriteType(Type type)
+        {
+            return typeof(JsonValue).IsAssignableFrom(type);
+        }
+
         protected override object ReadInternal(Type type, byte[] body, MediaType contentType)
         {
             return m_mapper.Deserialize(type, JsonValue.Parse(GetEncoding(contentType).GetString(body)));
+        }
+
+        protected override byte[] WriteInternal(object content, out string contentType)
+        {
+            contentType = MediaType.APPLICATION_JSON + ";charset=utf-8";
+            return Encoding.UTF8.GetBytes(content.ToString());
         }
     }
 }

@@ -1,5 +1,6 @@
-// Stand-in for Spring.NET's Spring.Http and Spring.Http.Client: methods, media types, the response and request interceptors.
+// Stand-in for Spring.NET's Spring.Http and Spring.Http.Client: methods, media types, request entities and headers, the response and request interceptors.
 using System;
+using System.Collections.Specialized;
 using System.IO;
 using System.Net;
 
@@ -9,10 +10,13 @@ namespace Spring.Http
     {
         public static readonly HttpMethod GET = new HttpMethod("GET");
         public static readonly HttpMethod POST = new HttpMethod("POST");
+        public static readonly HttpMethod PUT = new HttpMethod("PUT");
+        public static readonly HttpMethod DELETE = new HttpMethod("DELETE");
 
         private readonly string m_method;
 
-        private HttpMethod(string method)
+        /// <summary>A method by its name, also one HTTP does not define (such as MOVE).</summary>
+        public HttpMethod(string method)
         {
             m_method = method;
         }
@@ -77,6 +81,41 @@ namespace Spring.Http
         {
             return Type + "/" + Subtype + (CharSet == null ? string.Empty : ";charset=" + CharSet);
         }
+    }
+
+    /// <summary>Request headers by name.</summary>
+    public class HttpHeaders : NameValueCollection
+    {
+    }
+
+    /// <summary>A request's body with its headers.</summary>
+    public class HttpEntity
+    {
+        public HttpEntity(object body) : this(body, new HttpHeaders()) { }
+
+        public HttpEntity(object body, HttpHeaders headers)
+        {
+            Body = body;
+            Headers = headers;
+        }
+
+        public object Body { get; private set; }
+
+        public HttpHeaders Headers { get; private set; }
+    }
+
+    /// <summary>A response's status and its body read as T.</summary>
+    public class HttpResponseMessage<T> where T : class
+    {
+        public HttpResponseMessage(T body, HttpStatusCode statusCode)
+        {
+            Body = body;
+            StatusCode = statusCode;
+        }
+
+        public T Body { get; private set; }
+
+        public HttpStatusCode StatusCode { get; private set; }
     }
 }
 

@@ -5,6 +5,7 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Text;
+using System.Threading;
 using System.Threading.Tasks;
 using Spring.Http;
 using Spring.Http.Client;
@@ -71,12 +72,12 @@ namespace Spring.Rest.Client
 
         public T GetForObject<T>(Uri url) where T : class
         {
-            return Exchange<T>(url, HttpMethod.GET, null);
+            return Exchange<T>(url, HttpMethod.GET, new HttpEntity(null)).Body;
         }
 
         public T PostForObject<T>(Uri url, object request) where T : class
         {
-            return Exchange<T>(url, HttpMethod.POST, request);
+            return Exchange<T>(url, HttpMethod.POST, new HttpEntity(request)).Body;
         }
 
         public virtual Task<T> GetForObjectAsync<T>(Uri url) where T : class
@@ -94,7 +95,13 @@ namespace Spring.Rest.Client
             return PostForObjectAsync<T>(new Uri(url, UriKind.RelativeOrAbsolute), request);
         }
 
-        private T Exchange<T>(Uri url, HttpMethod method, object body) where T : class
+        /// <summary>Any method, with the entity's headers and body; the answer's status and its body read as T.</summary>
+        public Task<HttpResponseMessage<T>> ExchangeAsync<T>(Uri url, HttpMethod method, HttpEntity requestEntity, CancellationToken cancellationToken) where T : class
+        {
+            return Task.Factory.StartNew(() => Exchange<T>(url, method, requestEntity), cancellationToken);
+        }
+
+        private HttpResponseMessage<T> Exchange<T>(Uri url, HttpMethod method, HttpEntity entity) where T : class
         {
             if (!url.IsAbsoluteUri)
                 url = new Uri(BaseAddress, url);
@@ -103,6 +110,9 @@ namespace Spring.Rest.Client
             request.Method = method.ToString();
             foreach (IClientHttpRequestInterceptor interceptor in RequestInterceptors)
                 interceptor.BeforeExecute(request);
+            foreach (string name in entity.Headers)
+                SetHeader(request, name, entity.Headers[name]);
+            object body = entity.Body;
 
             if (body != null)
             {
@@ -136,13 +146,25 @@ namespace Spring.Rest.Client
             using (Stream check = response.Body)
             {
                 if (check.Length == 0)
-                    return null;
+                    return new HttpResponseMessage<T>(null, response.StatusCode);
             }
             MediaType contentType = MediaType.Parse(response.ContentType);
             IHttpMessageConverter reader = MessageConverters.FirstOrDefault(c => c.CanRead(typeof(T), contentType));
             if (reader == null)
                 throw new RestClientException(string.Format("No message converter can read {0} from '{1}'.", typeof(T), contentType));
-            return (T)reader.Read(typeof(T), response);
+            return new HttpResponseMessage<T>((T)reader.Read(typeof(T), response), response.StatusCode);
+        }
+
+        private static void SetHeader(HttpWebRequest request, string name, string value)
+        {
+            // HttpWebRequest takes the Range header ("bytes=first-last") only through AddRange
+            if (name.Equals("Range", StringComparison.OrdinalIgnoreCase))
+            {
+                string[] range = value.Substring(value.IndexOf('=') + 1).Split('-');
+                request.AddRange(long.Parse(range[0]), long.Parse(range[1]));
+            }
+            else
+                request.Headers[name] = value;
         }
     }
 }

@@ -34,9 +34,13 @@ namespace Spring.Social.OAuth2
             if (accessToken != null)
                 restTemplate.RequestInterceptors.Add(new HeaderInterceptor("Authorization", "Bearer " + accessToken));
             ConfigureRestTemplate(restTemplate);
+            RestTemplate = restTemplate;
         }
 
         public bool IsAuthorized { get { return m_accessToken != null; } }
+
+        /// <summary>The RestTemplate bound to the access token.</summary>
+        public RestTemplate RestTemplate { get; private set; }
 
         protected virtual void ConfigureRestTemplate(RestTemplate restTemplate)
         {
