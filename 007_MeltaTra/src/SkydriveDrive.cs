@@ -1005,12 +1005,13 @@ namespace MeltaTra
 
         public override IFile MoveFile(String orgPath, String destPath)
         {
+            string orgId = getSDId(orgPath);
             SkydriveFile orgFile = TreeRemoveFile(orgPath) as SkydriveFile;
             try
             {
                 SkydriveFile newFile = new SkydriveFile(this, orgFile.NameWithExtension, destPath);
                 busyExceptionHandle.WaitResource();
-                newFile.FileEntryData = new EntryData(m_proxy.ApiClient.MoveAsync(getSDId(orgPath), getSDId(destPath)).Result);
+                newFile.FileEntryData = new EntryData(m_proxy.ApiClient.MoveAsync(orgId, getSDId(destPath)).Result);
                 return TreeCreateFile(newFile);
             }
             catch (Exception ex)

@@ -1,0 +1,227 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Text;
+using System.Threading;
+using CloudServers;
+using MeltaTra;
+using Ralbezo.DeviceUtility;
+using RalbezoCore;
+using RalbezoCore.Device;
+using RalbezoCore.File;
+using Spring.Social.Skydrive.Api.Impl;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace MeltaTra.Tests
+{
+    /// <summary>The Skydrive device's jobs, through MeltaTra.Factory, against the local Live stand-in serving a temporary folder.</summary>
+    public class SkydriveDriveTests : IDisposable
+    {
+        private static readonly DateTime s_seeded = new DateTime(2026, 1, 2, 3, 4, 5, DateTimeKind.Utc);
+
+        private readonly string m_work = Path.Combine(Path.GetTempPath(), "meltatra-tests-" + Guid.NewGuid().ToString("N"));
+        private readonly LiveService m_service;
+        private readonly string m_remote;
+        private readonly string m_appToken;
+        private readonly string m_userToken;
+        private readonly string m_refreshToken;
+
+        private class ConfigSection : Dictionary<string, string>, IConfigSectionProtocol
+        {
+            public string GetValue(string name)
+            {
+                string value;
+                return TryGetValue(name, out value) ? value : null;
+            }
+        }
+
+        public SkydriveDriveTests()
+        {
+            m_service = new LiveService(Path.Combine(m_work, "served"));
+            SkydriveTemplate.ServiceBaseUrl = m_service.BaseUrl;
+            m_remote = Path.Combine(m_service.Root, "cad");
+            Seed("a.txt", "alpha");
+            Seed(Path.Combine("sub", "b.dwg"), "bravo drawing");
+            Seed(Path.Combine("sub", "c.bin"), "not a cared type");
+
+            m_appToken = Path.Combine(m_work, "host.token");
+            m_userToken = Path.Combine(m_work, "client.token");
+            m_refreshToken = m_service.IssueRefreshToken();
+            new AuthorizeTokenFile(m_appToken) { TokenValue = "old-access", TokenSecret = m_refreshToken }.WriteTokenFile();
+        }
+
+        public void Dispose()
+        {
+            m_service.Dispose();
+            SkydriveTemplate.ServiceBaseUrl = null;
+            Directory.Delete(m_work, true);
+        }
+
+        private void Seed(string relPath, string text)
+        {
+            string full = Path.Combine(m_remote, relPath);
+            Directory.CreateDirectory(Path.GetDirectoryName(full));
+            File.WriteAllText(full, text);
+            File.SetLastWriteTimeUtc(full, s_seeded);
+        }
+
+        private SkydriveDrive CreateDevice(string path = "cad", bool syncDelete = true, string appToken = null)
+        {
+            ConfigSection section = new ConfigSection
+            {
+                { "id", "skydrive-test" }, { "name", "Skydrive" }, { "path", path }, { "exts", "txt;dwg" },
+                { "bCanWrite", "true" }, { "bSyncDelete", syncDelete.ToString() },
+                { "appTokenFilePath", appToken ?? m_appToken }, { "userTokenFilePath", m_userToken }
+            };
+            return (SkydriveDrive)new MeltaTra.Factory().CreateDevice(section);
+        }
+
+        private SkydriveDrive Connected(bool syncDelete = true)
+        {
+            SkydriveDrive device = CreateDevice(syncDelete: syncDelete);
+            Assert.True(device.Connect());
+            return device;
+        }
+
+        /// <summary>Pulse rescans at most once in 30 s: lets that time have passed.</summary>
+        private static void LetSyncIntervalPass(SkydriveDrive device)
+        {
+            typeof(SkydriveDrive).GetField("m_LastTrigTime", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(device, DateTime.MinValue);
+        }
+
+        private static List<string> Pulse(SkydriveDrive device)
+        {
+            List<string> events = new List<string>();
+            device.FileEventHandler = (sender, e) => events.Add(e.EventType + " " + e.Path);
+            device.Pulse();
+            return events.OrderBy(e => e, StringComparer.Ordinal).ToList();
+        }
+
+        private static string[] Names(DirectoryNode dir)
+        {
+            return dir.GetSubNodes().Select(n => n.Name).OrderBy(n => n, StringComparer.Ordinal).ToArray();
+        }
+
+        private static string ReadAll(IFile file)
+        {
+            try
+            {
+                return new StreamReader(file.OpenForRead(), Encoding.UTF8).ReadToEnd();
+            }
+            finally
+            {
+                file.Close();
+            }
+        }
+
+        [Fact]
+        public void Connect_FindsOrCreatesThePathFolders_TreeMirrorsTheRemoteFolder()
+        {
+            SkydriveDrive device = CreateDevice();
+
+            Assert.True(device.Connect());
+
+            Assert.True(device.IsConnected);
+            Assert.Equal(new[] { "a.txt", "sub" }, Names(device.RootDirectory));
+            Assert.Equal(new[] { "b.dwg" }, Names((DirectoryNode)device.RootDirectory.GetSubNode("sub")));
+            Assert.Equal(13, device.GetFile("sub/b.dwg").Size);
+            Assert.NotEqual(m_refreshToken, new AuthorizeTokenFile(m_appToken).TokenSecret);
+
+            Assert.True(CreateDevice("cad/new/deeper").Connect());
+            Assert.True(Directory.Exists(Path.Combine(m_remote, "new", "deeper")));
+        }
+
+        [Fact]
+        public void CreateFile_IsUploadedOnClose_AndReadsBack()
+        {
+            SkydriveDrive device = Connected();
+
+            IFile file = device.CreateFile("new/n.txt");
+            byte[] text = Encoding.UTF8.GetBytes("written by the device");
+            file.OpenForWrite().Write(text, 0, text.Length);
+            file.Close();
+
+            Assert.Equal("written by the device", File.ReadAllText(Path.Combine(m_remote, "new", "n.txt")));
+            Assert.Equal("written by the device", ReadAll(device.GetFile("new/n.txt")));
+        }
+
+        [Fact]
+        public void Move_FileAndFolder()
+        {
+            SkydriveDrive device = Connected();
+
+            IFile moved = device.MoveFile("a.txt", "sub");
+            device.MoveDirectory("sub", "other/sub");
+
+            Assert.Equal("sub/a.txt", moved.RelativePathWithName);
+            Assert.Equal("alpha", File.ReadAllText(Path.Combine(m_remote, "other", "sub", "a.txt")));
+            Assert.True(File.Exists(Path.Combine(m_remote, "other", "sub", "b.dwg")));
+            Assert.False(Directory.Exists(Path.Combine(m_remote, "sub")));
+            Assert.Equal(new[] { "other" }, Names(device.RootDirectory));
+            Assert.NotNull(device.RootDirectory.GetSubNode("other") as DirectoryNode);
+        }
+
+        [Fact]
+        public void Delete_FileAndFolderWithSyncDelete_KeptWithout()
+        {
+            SkydriveDrive device = Connected();
+
+            device.DeleteFile("a.txt");
+            device.DeleteDirectory("sub");
+
+            Assert.True(SpinWait.SpinUntil(() => !File.Exists(Path.Combine(m_remote, "a.txt")) && !Directory.Exists(Path.Combine(m_remote, "sub")), 5000));
+            Assert.False(device.HasFile("a.txt"));
+            Assert.Empty(device.RootDirectory.GetSubNodes());
+
+            Seed("k.txt", "kept");
+            SkydriveDrive keeping = Connected(syncDelete: false);
+            keeping.DeleteFile("k.txt");
+            Thread.Sleep(200);
+            Assert.True(File.Exists(Path.Combine(m_remote, "k.txt")));
+        }
+
+        [Fact]
+        public void Pulse_ServiceSideChanges_ArriveAsEvents()
+        {
+            SkydriveDrive device = Connected();
+            Assert.Equal(new[] { "DirCreate /sub", "FileCreate a.txt", "FileCreate sub/b.dwg" }, Pulse(device));
+
+            File.WriteAllText(Path.Combine(m_remote, "new.txt"), "new remotely");
+            File.WriteAllText(Path.Combine(m_remote, "a.txt"), "alpha, changed remotely");
+            File.SetLastWriteTimeUtc(Path.Combine(m_remote, "a.txt"), s_seeded.AddHours(1));
+            File.Delete(Path.Combine(m_remote, "sub", "b.dwg"));
+            LetSyncIntervalPass(device);
+
+            Assert.Equal(new[] { "FileCreate new.txt", "FileDelete sub/b.dwg", "FileModify a.txt" }, Pulse(device));
+            Assert.True(device.HasFile("new.txt"));
+            Assert.False(device.HasFile("sub/b.dwg"));
+            Assert.Equal("alpha, changed remotely", ReadAll(device.GetFile("a.txt")));
+        }
+
+        [Fact]
+        public void Pulse_DeviceFolderDeletedOnTheService_RemovesTheLocalSubtree()
+        {
+            SkydriveDrive device = Connected();
+            Pulse(device);
+
+            Directory.Delete(m_remote, true);
+            LetSyncIntervalPass(device);
+
+            Assert.Equal(new[] { "DirDelete ", "DirDelete sub", "FileDelete a.txt" }, Pulse(device));
+            Assert.Empty(device.RootDirectory.GetSubNodes());
+        }
+
+        [Fact]
+        public void Connect_WithoutTokenFile_AnswersFalse()
+        {
+            SkydriveDrive device = CreateDevice(appToken: Path.Combine(m_work, "missing.token"));
+
+            Assert.False(device.Connect());
+            Assert.False(device.IsConnected);
+        }
+    }
+}
