@@ -104,18 +104,15 @@ namespace Spring.Http
         public HttpHeaders Headers { get; private set; }
     }
 
-    /// <summary>A response's status and its body read as T.</summary>
+    /// <summary>A response's body read as T.</summary>
     public class HttpResponseMessage<T> where T : class
     {
-        public HttpResponseMessage(T body, HttpStatusCode statusCode)
+        public HttpResponseMessage(T body)
         {
             Body = body;
-            StatusCode = statusCode;
         }
 
         public T Body { get; private set; }
-
-        public HttpStatusCode StatusCode { get; private set; }
     }
 }
 

@@ -95,7 +95,7 @@ namespace Spring.Rest.Client
             return PostForObjectAsync<T>(new Uri(url, UriKind.RelativeOrAbsolute), request);
         }
 
-        /// <summary>Any method, with the entity's headers and body; the answer's status and its body read as T.</summary>
+        /// <summary>Any method, with the entity's headers and body; the answer's body read as T.</summary>
         public Task<HttpResponseMessage<T>> ExchangeAsync<T>(Uri url, HttpMethod method, HttpEntity requestEntity, CancellationToken cancellationToken) where T : class
         {
             return Task.Factory.StartNew(() => Exchange<T>(url, method, requestEntity), cancellationToken);
@@ -146,13 +146,13 @@ namespace Spring.Rest.Client
             using (Stream check = response.Body)
             {
                 if (check.Length == 0)
-                    return new HttpResponseMessage<T>(null, response.StatusCode);
+                    return new HttpResponseMessage<T>(null);
             }
             MediaType contentType = MediaType.Parse(response.ContentType);
             IHttpMessageConverter reader = MessageConverters.FirstOrDefault(c => c.CanRead(typeof(T), contentType));
             if (reader == null)
                 throw new RestClientException(string.Format("No message converter can read {0} from '{1}'.", typeof(T), contentType));
-            return new HttpResponseMessage<T>((T)reader.Read(typeof(T), response), response.StatusCode);
+            return new HttpResponseMessage<T>((T)reader.Read(typeof(T), response));
         }
 
         private static void SetHeader(HttpWebRequest request, string name, string value)

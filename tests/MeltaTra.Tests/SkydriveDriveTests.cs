@@ -5,12 +5,14 @@ using System.Linq;
 using System.Reflection;
 using System.Text;
 using System.Threading;
+using System.Threading.Tasks;
 using CloudServers;
 using MeltaTra;
 using Ralbezo.DeviceUtility;
 using RalbezoCore;
 using RalbezoCore.Device;
 using RalbezoCore.File;
+using Spring.Social.Skydrive.Api;
 using Spring.Social.Skydrive.Api.Impl;
 using Xunit;
 
@@ -162,7 +164,7 @@ namespace MeltaTra.Tests
             Assert.True(File.Exists(Path.Combine(m_remote, "other", "sub", "b.dwg")));
             Assert.False(Directory.Exists(Path.Combine(m_remote, "sub")));
             Assert.Equal(new[] { "other" }, Names(device.RootDirectory));
-            Assert.NotNull(device.RootDirectory.GetSubNode("other") as DirectoryNode);
+            Assert.NotNull(((DirectoryNode)device.RootDirectory.GetSubNode("other")).GetSubNode("sub") as DirectoryNode);
         }
 
         [Fact]
@@ -213,6 +215,22 @@ namespace MeltaTra.Tests
 
             Assert.Equal(new[] { "DirDelete ", "DirDelete sub", "FileDelete a.txt" }, Pulse(device));
             Assert.Empty(device.RootDirectory.GetSubNodes());
+        }
+
+        [Fact]
+        public void Api_RangeDownload_AndTheServiceErrorsUnwrappedOnce()
+        {
+            ISkydrive api = Connected().m_proxy.ApiClient;
+            string folderId = api.GetFilesAsync("me/skydrive").Result.data["cad"].id;
+            Entry a = api.GetFilesAsync(folderId).Result.data["a.txt"];
+
+            Assert.Equal("lph", Encoding.UTF8.GetString(api.DownloadPartialFileAsync(a.id, 1, 3).Result.Content));
+
+            SkydriveApiException missing = Assert.IsType<SkydriveApiException>(Assert.Throws<AggregateException>(() => api.GetAsync("file.999").Result).InnerException);
+            Assert.Equal(SkydriveApiError.PathNotFound, missing.Error);
+            Assert.Equal("The resource 'file.999' doesn't exist.", missing.Message);
+            Task<Entry> kept = api.UploadAsync(new MemoryStream(new byte[1]), "a.txt", folderId, OverwriteOption.DoNotOverwrite);
+            Assert.Equal(SkydriveApiError.BadParameter, Assert.IsType<SkydriveApiException>(Assert.Throws<AggregateException>(() => kept.Result).InnerException).Error);
         }
 
         [Fact]
