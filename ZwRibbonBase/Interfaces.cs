@@ -13,11 +13,13 @@ namespace ZwRibbonBase
     }
 
     /// <summary>
-    /// The ribbon as the host holds it. The host calls the ribbon's own public members; none is called
-    /// through this interface.
+    /// The ribbon as the host holds it. The host calls the ribbon's own public members; the CUI editor's
+    /// "save workspace as" dialog calls the two below.
     /// </summary>
     public interface IRibbonUI
     {
+        bool IsWSNameExist(string sWSName);
+        void CurrentWSSaveAs(string sWsName);
     }
 
     /// <summary>
