@@ -2,7 +2,6 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using ZwRibbonBase;
-using ZwRibbonControls.CUIControls.ZwCUIObject;
 using ZwRibbonControls.CUIControls.ZwFrmWorkspace;
 using GarreBex;
 
