@@ -46,6 +46,32 @@ namespace ZwRibbonControls.Tests
         }
 
         [Fact]
+        public void CuiLoadLoadsThenUnloadsAPartialFile()
+        {
+            ZwCUIMainTree tree = new ZwCUIMainTree();
+            Assert.True(tree.AddCUIFile(CopySample("Sample.cuix", "LoadMainSample")));
+            string part = CopySample("Express.cuix", "LoadPartSample");
+            using (ZwFrmCuiLoad form = new ZwFrmCuiLoad())
+            {
+                form.MainTree = tree;
+                form.Show();
+                ListView files = Find<ListView>(form, "lvFiles");
+                Assert.Equal(0, files.Items.Count);
+
+                Find<TextBox>(form, "txtFile").Text = part;
+                Find<Button>(form, "btnLoad").PerformClick();
+                Assert.Equal(new[] { "LoadPartSample" }, tree.PartCUIFiles.Select(f => f.Key.ToString()));
+                Assert.Equal("LoadPartSample " + part + " Partial", string.Join(" ", files.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text)));
+
+                files.Items[0].Selected = true;
+                Find<Button>(form, "btnUnload").PerformClick();
+                Assert.Empty(tree.PartCUIFiles);
+                Assert.Equal(0, files.Items.Count);
+                Assert.Equal(1, tree.CUIFiles.Count);
+            }
+        }
+
+        [Fact]
         public void WorkspaceSettingsHideAWorkspaceAndSaveIntoTheFile()
         {
             string path = CopySample("Sample.cuix", "WSSettingSample");
