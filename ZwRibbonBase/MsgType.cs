@@ -86,7 +86,6 @@ namespace ZwRibbonBase
         AC_PC_RIBBON_WS_SET,
         AC_PC_SMALL_ICON_UP,
         ADDDATA_FROM_SETUPFILE,
-        ADD_TREEITEM,
         ActiveItemChanged,
         COPYWORKSPACE,
         CUSTOMERWORKSPACESQUIENCE,
@@ -148,7 +147,6 @@ namespace ZwRibbonBase
         RIBBON_UPDATE_TOGGLE_BUTTONS,
         RemoveChildElement,
         RibbonBar_Selected,
-        SELECTED_TREEITEM,
         SELECT_USEFUL_COMMAND,
         SETCURRENTWORKSPACE,
         SETDEFAULTWORKSPACE,
@@ -204,6 +202,9 @@ namespace ZwRibbonBase
         MsgShowCUIEditor = AC_PC_IS_HAVING_DOCUMENT,
         MsgSelectWorkSpace = AC_COMMAND_SHOW_SETTINGS,
         RENAMECOMMAND = SubNodeItemRename,
+        // the CUI tree's items tell the tree of themselves and of their selection (the tree keeps them for Find)
+        ADD_TREEITEM = TreeViewItemInit,
+        SELECTED_TREEITEM = ActiveItemChanged,
         // the CUI file answers a command asked for by its id (the property pane's request) with the command
         ID_MSG_ChangeDefaultWorkSpace = Msg_DoCmd_Get_MenuMacro_ByID,
         ID_MSG_GetCtrlMacro = Msg_ToolBar_CommandChanged,
