@@ -162,7 +162,7 @@ namespace ZwRibbonControls
             INode root;
             if (file == m_MainTree.MainCuiFile)
             {
-                root = m_MainTree.GetTreeNode(m_MainTree.GetCurrentWS());
+                root = m_MainTree.GetTreeNode(m_MainTree.GetCurrentWS()) ?? new ZwRootNode(file);
             }
             else
             {
