@@ -160,9 +160,10 @@ namespace ZwRibbonBase
         VIEW_NW_ISO,
     }
 
+    // the licensed edition; 0 (what an unlicensed product reads) is none of them
     public enum ProdType
     {
-        PT_CAD,
-        PT_Mechanical,
+        PT_CAD = 1,
+        PT_Mechanical = 2,
     }
 }

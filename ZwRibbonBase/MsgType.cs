@@ -82,9 +82,10 @@ namespace ZwRibbonBase
         AC_PC_RIBBON_CONTEXTTYPE_CHANGE,
         AC_PC_RIBBON_ONLY_BUTTON_UP,
         AC_PC_RIBBON_SHOW_MENU,
-        AC_PC_RIBBON_UPDATE_TREE,
-        AC_PC_RIBBON_WS_SET,
-        AC_PC_SMALL_ICON_UP,
+        // the workspace settings were saved / the workspaces changed: the range the workspace combo registers
+        AC_PC_RIBBON_UPDATE_TREE = 2001901,
+        AC_PC_RIBBON_WS_SET = 2001900,
+        AC_PC_SMALL_ICON_UP = AC_PC_RIBBON_SHOW_MENU + 3,
         ADDDATA_FROM_SETUPFILE,
         ADD_TREEITEM,
         ActiveItemChanged,

@@ -153,6 +153,11 @@ namespace ZwRibbonBase
     {
         public string sCmdName;
         public string sCmd;
+
+        public override string ToString()
+        {
+            return sCmdName;
+        }
     }
 
     public class ZwFileInfo

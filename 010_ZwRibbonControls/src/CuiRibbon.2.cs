@@ -9,8 +9,6 @@ using ZwRibbonBase;
 using System.Windows.Controls;
 using System.Windows.Threading;
 using GarreBex;
-using ZwRibbonControls.OtherCUIControls;
-using ZwRibbonControls.Win32;
 using ZwRibbonControls.CUIControls.ZwFrmWorkspace;
 using System.Windows.Interop;
 

@@ -18,7 +18,7 @@ namespace ZwRibbonControls {
         public void OnMessage(ZwRibbonBase.MsgType nId, object wParam, object lParam) {
             switch (nId) {
                 case ZwRibbonBase.MsgType.AC_COMMAND_ACTIVATE_END:
-                    this.wrapperObj.ReturnFocusToMainframe();
+                    wrapperObj.ReturnFocusToMainframe();
                     break;
                 case ZwRibbonBase.MsgType.AC_PC_PRODUCT_TYPE_CHANGE: {
                     int nAuthType = wrapperObj.GetCurrentAuthType();
@@ -173,18 +173,18 @@ namespace ZwRibbonControls {
                     this.Ribbon.IsMinimized = !this.Ribbon.IsMinimized;
                     if (string.Compare(this.Ribbon.ZwIsClassic, "ribbon", true) == 0) {
                         if (this.Ribbon.IsMinimized) {
-                            this.wrapperObj.SetRibbonMinimize(0xff02);
+                            wrapperObj.SetRibbonMinimize(0xff02);
                             GarreBex.ZwNetBase.SetSysVarValue("ZWRIBBONTABHIDE", 1);
                         } else {
-                            this.wrapperObj.SetRibbonMinimize(0xff01);
+                            wrapperObj.SetRibbonMinimize(0xff01);
                             GarreBex.ZwNetBase.SetSysVarValue("ZWRIBBONTABHIDE", 0);
                         }
                     } else if (string.Compare(this.Ribbon.ZwIsClassic, "both", true) == 0) {
                         if (this.Ribbon.IsMinimized) {
-                            this.wrapperObj.SetRibbonMinimize(0xff05);
+                            wrapperObj.SetRibbonMinimize(0xff05);
                             GarreBex.ZwNetBase.SetSysVarValue("ZWRIBBONTABHIDE", 1);
                         } else {
-                            this.wrapperObj.SetRibbonMinimize(0xff04);
+                            wrapperObj.SetRibbonMinimize(0xff04);
                             GarreBex.ZwNetBase.SetSysVarValue("ZWRIBBONTABHIDE", 0);
                         }
                     }
@@ -334,13 +334,13 @@ namespace ZwRibbonControls {
                             }
 
                         } else {
-                            this.wrapperObj.ExecuteCommand(wParam.ToString(), Convert.ToInt32(lParam));
+                            wrapperObj.ExecuteCommand(wParam.ToString(), Convert.ToInt32(lParam));
                         }
                     } else {
                         if ((int)lParam == -1) {
                             return;
                         }
-                        this.wrapperObj.ExecuteCommand(wParam.ToString(), Convert.ToInt32(lParam));
+                        wrapperObj.ExecuteCommand(wParam.ToString(), Convert.ToInt32(lParam));
                     }
                     break;
                 case ZwRibbonBase.MsgType.AC_PC_RIBBON_SHOW_MENU:
@@ -350,14 +350,14 @@ namespace ZwRibbonControls {
                             int ptInfo = (int)(pt.Y);
                             ptInfo <<= 16;
                             ptInfo |= ((int)(pt.X));
-                            this.wrapperObj.ExecuteCommand(wParam.ToString(), 0xF0A1, 0, ptInfo);
+                            wrapperObj.ExecuteCommand(wParam.ToString(), 0xF0A1, 0, ptInfo);
                             return;
                         } else if (wParam.ToString().ToUpper().Contains("SHOWMAINMENU")) {
                             System.Windows.Point pt = (System.Windows.Point)((lParam as EvnoTec.Controls.ZwRibbon.RibbonButton).PointToScreen(new System.Windows.Point(0, (lParam as EvnoTec.Controls.ZwRibbon.RibbonButton).ActualHeight)));
                             int ptInfo = (int)(pt.Y);
                             ptInfo <<= 16;
                             ptInfo |= ((int)(pt.X));
-                            this.wrapperObj.ExecuteCommand(wParam.ToString(), 0xE140, 0, ptInfo);
+                            wrapperObj.ExecuteCommand(wParam.ToString(), 0xE140, 0, ptInfo);
                             return;
                         }
                     }
@@ -368,11 +368,11 @@ namespace ZwRibbonControls {
                     }
                     string strId = wParam.ToString();
                     if (string.Compare(strId, "ribbon", true) == 0) {
-                        this.wrapperObj.SetRibbonMinimize(0xff01);
+                        wrapperObj.SetRibbonMinimize(0xff01);
                     } else if (string.Compare(strId, "classic", true) == 0) {
-                        this.wrapperObj.SetRibbonMinimize(0xff03);
+                        wrapperObj.SetRibbonMinimize(0xff03);
                     } else if (string.Compare(strId, "both", true) == 0) {
-                        this.wrapperObj.SetRibbonMinimize(0xff04);
+                        wrapperObj.SetRibbonMinimize(0xff04);
                     }
                     break;
                 case ZwRibbonBase.MsgType.RIBBON_CMD_UPDATE:
@@ -475,7 +475,7 @@ namespace ZwRibbonControls {
                     } else if (strCommand.ToUpper().Contains("^C^C_RECOVER")) {
                         param2 = -4;
                     }
-                    this.wrapperObj.ExecuteCommand(strCommand, param2);
+                    wrapperObj.ExecuteCommand(strCommand, param2);
                     break;
                 case ZwRibbonBase.MsgType.AC_PC_COMMAND_RIBBON_UPDATE_SEPARTOR:
                     if (wParam == null) {

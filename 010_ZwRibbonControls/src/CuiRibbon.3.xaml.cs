@@ -14,7 +14,6 @@ namespace ZwRibbonControls
 	using System.Windows.Threading;
 	using ZwRibbonBase;
 	using GarreBex;
-	using ZwCoreNetWrapper;
 	using EvnoTec.Controls.ZwRibbon;
 	
 	/// <summary>

@@ -194,7 +194,7 @@ namespace ZwRibbonControls
         public List<RibbonTab> GetTabs(Ribbon ribbon)
         {
             List<RibbonTab> tab_list = new List<RibbonTab>();
-            System.Collections.IEnumerator em = ribbon.Items.GetEnumerator();
+            System.Collections.IEnumerator em = ((System.Collections.IEnumerable)ribbon.Items).GetEnumerator();
             while (em.MoveNext())
             {
                 System.Type t = em.Current.GetType();

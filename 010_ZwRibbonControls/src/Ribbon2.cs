@@ -7,7 +7,6 @@ using System.Windows.Automation.Provider;
 using System.Windows.Media.Animation;
 using EvnoTec.Controls.ZwRibbon;
 using ZwRibbonControls;
-using ZwManaged.CAD;
 
 
 namespace ZwRibbonControls
