@@ -21,7 +21,6 @@ namespace ZwRibbonControls
 		}
 		private void layer_LayerStateChangeEvent(object sender, ZwWpfEventArgs e)
 		{
-			ZwComboBox4Layer tbs = sender as ZwComboBox4Layer;
 			LayerInfo li = e.Data as LayerInfo;
 			if (li != null)
 			{
@@ -35,9 +34,7 @@ namespace ZwRibbonControls
 					li.IsLayFrozen = b_li.IsLayFrozen;
 					li.LayerColor = b_li.LayerColor;
 				}
-				tbs.Items.Refresh();
 			}
-			tbs.LayerStateBeChanging = false;
 		}
 		private void layer_DropDownOpened(object sender, EventArgs e)
 		{

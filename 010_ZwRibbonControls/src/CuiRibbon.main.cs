@@ -75,6 +75,8 @@ namespace ZwRibbonControls
         private Style RibbonContextHeaderStyle;
         private Style RibbonContextTabStyle;
         private Style RibbonContextGroupStyle;
+        // the elements the edition hides
+        private List<FrameworkElement> m_EditionHidden = new List<FrameworkElement>();
 
         // the messages OnMessage handles
         private static readonly MsgType[] m_RibbonMessages = new MsgType[]
@@ -166,6 +168,7 @@ namespace ZwRibbonControls
             m_TabExreference = null;
             m_TabTableCell = null;
             m_pCurTab = null;
+            m_EditionHidden.Clear();
 
             RemoveAllItem(_ribbon);
             if (_ribbon.QuickAccessToolBar != null)
@@ -272,6 +275,11 @@ namespace ZwRibbonControls
             {
                 CollectElements(_ribbon.QuickAccessToolBar, lstElements);
             }
+            foreach (FrameworkElement fe in m_EditionHidden)
+            {
+                fe.Visibility = Visibility.Visible;
+            }
+            m_EditionHidden.Clear();
             foreach (FrameworkElement fe in lstElements)
             {
                 ZwWpfElement pWpfElement = fe.Tag as ZwWpfElement;
@@ -285,8 +293,11 @@ namespace ZwRibbonControls
                     continue;
                 }
                 string sCommand = pMacro.Macro.Command.ToUpper().Trim();
-                bool bExcluded = lstExclude.Find(s => sCommand.Contains(s)) != null;
-                fe.Visibility = bExcluded ? Visibility.Collapsed : Visibility.Visible;
+                if (lstExclude.Find(s => sCommand.Contains(s)) != null)
+                {
+                    fe.Visibility = Visibility.Collapsed;
+                    m_EditionHidden.Add(fe);
+                }
             }
         }
 
