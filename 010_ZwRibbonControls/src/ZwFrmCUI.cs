@@ -19,6 +19,12 @@ namespace ZwRibbonControls
         private CuiMainWnd m_MainWnd;
         private Button btnOK;
         private Button btnCancel;
+        // what the editor sends after it changed the files: the commands' SETFILEMODIFIED, a tree item's rename,
+        // the preview refresh after a drop or a workspace change, a property chosen in the property grid
+        private static readonly MsgType[] m_EditMessages = new MsgType[]
+        {
+            MsgType.SETFILEMODIFIED, MsgType.MsgNewUI_PanelsRename, MsgType.PreviewUpdate, MsgType.Msg_DoCmd_UpdatePreView,
+        };
 
         /// <summary>
         /// true once an edit was made
@@ -61,7 +67,10 @@ namespace ZwRibbonControls
             m_MainTree = mainTree;
             ZwUCHelp.G_MainTree = mainTree;
             bModiFied = false;
-            m_MsgCenter.SubscribeMsg(this, MsgType.SETFILEMODIFIED);
+            foreach (MsgType nId in m_EditMessages)
+            {
+                m_MsgCenter.SubscribeMsg(this, nId);
+            }
             m_MainWnd = new CuiMainWnd();
             m_Host.Child = m_MainWnd;
             m_MainWnd.Init(mainTree);
@@ -69,7 +78,10 @@ namespace ZwRibbonControls
 
         public void UnInit()
         {
-            m_MsgCenter.UnSubscribeMsg(this, MsgType.SETFILEMODIFIED);
+            foreach (MsgType nId in m_EditMessages)
+            {
+                m_MsgCenter.UnSubscribeMsg(this, nId);
+            }
             if (m_MainWnd != null)
             {
                 m_MainWnd.UnInit();
@@ -103,10 +115,7 @@ namespace ZwRibbonControls
 
         public void OnMessage(MsgType nId, object wParam, object lParam)
         {
-            if (nId == MsgType.SETFILEMODIFIED)
-            {
-                bModiFied = true;
-            }
+            bModiFied = true;
         }
     }
 }
