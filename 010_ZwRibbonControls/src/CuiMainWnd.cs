@@ -1,6 +1,7 @@
 using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Controls.Primitives;
 using System.Windows.Data;
 using System.Windows.Input;
 using ZwRibbonBase;
@@ -22,6 +23,8 @@ namespace ZwRibbonControls
         private UCProperty m_Property = new UCProperty();
         private UCInfomation m_Information = new UCInfomation();
         private UCButtonImage m_ButtonImage = new UCButtonImage();
+        // the property grid's note on the shown command (a command the edition does not provide)
+        private TextBlock m_Extends = new TextBlock() { Foreground = System.Windows.Media.Brushes.Red, TextWrapping = TextWrapping.Wrap };
         private ZwTreeViewItem m_RootItem;
         private Point m_DragStart;
         private DataTemplate m_CommandTemplate = new DataTemplate();
@@ -47,6 +50,8 @@ namespace ZwRibbonControls
             DockPanel.SetDock(m_Information, Dock.Top);
             DockPanel.SetDock(m_ButtonImage, Dock.Bottom);
             right.Children.Add(m_Information);
+            DockPanel.SetDock(m_Extends, Dock.Bottom);
+            right.Children.Add(m_Extends);
             right.Children.Add(m_ButtonImage);
             right.Children.Add(m_Property);
             AddTo(grid, right, 0, 1);
@@ -68,10 +73,12 @@ namespace ZwRibbonControls
             m_lstCommand.SelectionChanged += new SelectionChangedEventHandler(lstCommand_SelectionChanged);
             m_lstCommand.PreviewMouseLeftButtonDown += new MouseButtonEventHandler(lstCommand_PreviewMouseLeftButtonDown);
             m_lstCommand.PreviewMouseMove += new MouseEventHandler(lstCommand_PreviewMouseMove);
+            m_Property.AddHandler(TextBoxBase.TextChangedEvent, new TextChangedEventHandler(Property_TextChanged));
             m_MsgCenter.SubscribeMsg(this, MsgType.ActiveItemChanged);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_RunMenuMacro);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
+            m_MsgCenter.SubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
         }
 
         private static void AddTo(Grid grid, UIElement element, int row, int column)
@@ -111,6 +118,7 @@ namespace ZwRibbonControls
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_RunMenuMacro);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
             ClearTree();
             m_Tree.UnInit();
             m_Property.UnInit();
@@ -229,6 +237,15 @@ namespace ZwRibbonControls
             }
         }
 
+        // a value typed into the property grid is an edit of the file (ZwTextBox updates the field)
+        private void Property_TextChanged(object sender, TextChangedEventArgs e)
+        {
+            if (e.OriginalSource is ZwTextBox)
+            {
+                SendMessage(this, null, MsgType.SETFILEMODIFIED, null, null);
+            }
+        }
+
         private void lstCommand_PreviewMouseLeftButtonDown(object sender, MouseButtonEventArgs e)
         {
             m_DragStart = e.GetPosition(m_lstCommand);
@@ -314,6 +331,9 @@ namespace ZwRibbonControls
                         }
                         break;
                     }
+                case MsgType.Msg_Reset_CUS_Extends:
+                    m_Extends.Text = wParam as string;
+                    break;
                 default:
                     break;
             }
