@@ -148,7 +148,6 @@ namespace ZwRibbonBase
         RIBBON_UPDATE_TOGGLE_BUTTONS,
         RemoveChildElement,
         RibbonBar_Selected,
-        SELECT_USEFUL_COMMAND,
         SETCURRENTWORKSPACE,
         SETDEFAULTWORKSPACE,
         SETFILEMODIFIED,
@@ -203,6 +202,8 @@ namespace ZwRibbonBase
         MsgShowCUIEditor = AC_PC_IS_HAVING_DOCUMENT,
         MsgSelectWorkSpace = AC_COMMAND_SHOW_SETTINGS,
         RENAMECOMMAND = SubNodeItemRename,
+        // an image picked in the image list (name; 1 small, 2 large, 0 both): the property pane sets the command's images
+        SELECT_USEFUL_COMMAND = Msg_DoCmd_FileSelectDlg,
         // the CUI tree's items tell the tree of themselves and of their selection (the tree keeps them for Find)
         ADD_TREEITEM = TreeViewItemInit,
         SELECTED_TREEITEM = ActiveItemChanged,
