@@ -137,7 +137,6 @@ namespace ZwRibbonBase
         QUITWORKSPACESQUIENCE,
         REFLASH_CURRENTFILE_IMAGE,
         REFLASH_FILEIMAGE,
-        REFRESHPROPERTY,
         RIBBON_ADD_TILEMODE_BUTTON,
         RIBBON_ADD_TOGGLE_BUTTON,
         RIBBON_CMD_UPDATE,
@@ -148,8 +147,6 @@ namespace ZwRibbonBase
         RIBBON_UPDATE_TOGGLE_BUTTONS,
         RemoveChildElement,
         RibbonBar_Selected,
-        SETCURRENTWORKSPACE,
-        SETDEFAULTWORKSPACE,
         SETFILEMODIFIED,
         SelectTreeViewItem,
         SubNodeItemRename,
@@ -204,6 +201,11 @@ namespace ZwRibbonBase
         RENAMECOMMAND = SubNodeItemRename,
         // an image picked in the image list (name; 1 small, 2 large, 0 both): the property pane sets the command's images
         SELECT_USEFUL_COMMAND = Msg_DoCmd_FileSelectDlg,
+        // a tree command changed the shown object (a launcher's command removed, a default workspace set): the pane shows it again
+        REFRESHPROPERTY = Msg_DoCmd_Property_Refresh,
+        // a workspace is set default / current in the CUI tree: first every workspace item drops the flag
+        SETDEFAULTWORKSPACE = WorkSpaceInstall,
+        SETCURRENTWORKSPACE = WorkSpaceUnInstall,
         // the CUI tree's items tell the tree of themselves and of their selection (the tree keeps them for Find)
         ADD_TREEITEM = TreeViewItemInit,
         SELECTED_TREEITEM = ActiveItemChanged,
