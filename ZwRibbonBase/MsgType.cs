@@ -89,7 +89,6 @@ namespace ZwRibbonBase
         ADDDATA_FROM_SETUPFILE,
         ActiveItemChanged,
         COPYWORKSPACE,
-        CUSTOMERWORKSPACESQUIENCE,
         DelNodeFromWorkSpace,
         ET_ACTIVEDOCCHANGED,
         ET_ACTIVEVIEWBGCOLORCHANGED,
@@ -134,7 +133,6 @@ namespace ZwRibbonBase
         PanelsGroupCustom,
         PanelsGroupCustom2,
         PreviewUpdate,
-        QUITWORKSPACESQUIENCE,
         REFLASH_CURRENTFILE_IMAGE,
         REFLASH_FILEIMAGE,
         RIBBON_ADD_TILEMODE_BUTTON,
@@ -206,6 +204,9 @@ namespace ZwRibbonBase
         // a workspace is set default / current in the CUI tree: first every workspace item drops the flag
         SETDEFAULTWORKSPACE = WorkSpaceInstall,
         SETCURRENTWORKSPACE = WorkSpaceUnInstall,
+        // customise a workspace (the ZwCUIWorkSpace) / finish customising: the tree items show or hide their check boxes
+        CUSTOMERWORKSPACESQUIENCE = WorkSpaceCustom,
+        QUITWORKSPACESQUIENCE = WorkSpaceNonCustom,
         // the CUI tree's items tell the tree of themselves and of their selection (the tree keeps them for Find)
         ADD_TREEITEM = TreeViewItemInit,
         SELECTED_TREEITEM = ActiveItemChanged,
