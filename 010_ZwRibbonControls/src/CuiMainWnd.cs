@@ -28,6 +28,8 @@ namespace ZwRibbonControls
         private ZwTreeViewItem m_RootItem;
         private Point m_DragStart;
         private DataTemplate m_CommandTemplate = new DataTemplate();
+        // a tree item or a command was copied (menu, Ctrl+C, command list)
+        private static readonly MsgType[] m_CopyMessages = new MsgType[] { MsgType.COPYWORKSPACE, MsgType.MsgNewUI_KeyDown_Copy, MsgType.Msg_ReleaseLibraryCopy };
 
         /// <summary>
         /// the CUI file the tree shows
@@ -79,6 +81,10 @@ namespace ZwRibbonControls
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            foreach (MsgType nId in m_CopyMessages)
+            {
+                m_MsgCenter.SubscribeMsg(this, nId);
+            }
         }
 
         private static void AddTo(Grid grid, UIElement element, int row, int column)
@@ -119,6 +125,10 @@ namespace ZwRibbonControls
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            foreach (MsgType nId in m_CopyMessages)
+            {
+                m_MsgCenter.UnSubscribeMsg(this, nId);
+            }
             ClearTree();
             m_Tree.UnInit();
             m_Property.UnInit();
@@ -150,6 +160,22 @@ namespace ZwRibbonControls
                 }
             }
             item.UnInit();
+        }
+
+        // each item's Paste follows what was copied (ZwUCHelp's paste rules)
+        private static void UpdatePasteState(ZwTreeViewItem item)
+        {
+            if (item.m_PasteMenuItem != null)
+            {
+                item.m_PasteMenuItem.IsEnabled = ZwUCHelp.GetMenuItemState(item.Tag as INode);
+            }
+            foreach (object sub in item.Items)
+            {
+                if (sub is ZwTreeViewItem)
+                {
+                    UpdatePasteState(sub as ZwTreeViewItem);
+                }
+            }
         }
 
         private void cmbFile_SelectionChanged(object sender, SelectionChangedEventArgs e)
@@ -331,6 +357,14 @@ namespace ZwRibbonControls
                         }
                         break;
                     }
+                case MsgType.COPYWORKSPACE:
+                case MsgType.MsgNewUI_KeyDown_Copy:
+                case MsgType.Msg_ReleaseLibraryCopy:
+                    if (m_RootItem != null)
+                    {
+                        UpdatePasteState(m_RootItem);
+                    }
+                    break;
                 case MsgType.Msg_Reset_CUS_Extends:
                     m_Extends.Text = wParam as string;
                     break;
