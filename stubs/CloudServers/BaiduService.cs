@@ -251,11 +251,6 @@ namespace CloudServers
             return "/" + path.Trim('/');
         }
 
-        private bool Exists(string path)
-        {
-            return path != null && (File.Exists(Map(path)) || Directory.Exists(Map(path)));
-        }
-
         private long Id(string path)
         {
             long id;

@@ -226,6 +226,12 @@ namespace CloudServers
             return full;
         }
 
+        /// <summary>True when the served path "/a/b" is a file or folder on disk.</summary>
+        protected bool Exists(string path)
+        {
+            return path != null && (File.Exists(Map(path)) || Directory.Exists(Map(path)));
+        }
+
         /// <summary>The served path "/a/b" of a file or folder under the root.</summary>
         protected string ToServed(string full)
         {

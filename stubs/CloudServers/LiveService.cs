@@ -200,11 +200,6 @@ namespace CloudServers
             return id;
         }
 
-        private bool Exists(string served)
-        {
-            return File.Exists(Map(served)) || Directory.Exists(Map(served));
-        }
-
         private static string Parent(string served)
         {
             int at = served.LastIndexOf('/');
