@@ -12,6 +12,12 @@ namespace EvnoTec.ZaldeLix.Runtime
         private static readonly Dictionary<string, MethodInfo> m_Commands = new Dictionary<string, MethodInfo>(StringComparer.OrdinalIgnoreCase);
         private static readonly Dictionary<Type, object> m_Instances = new Dictionary<Type, object>();
 
+        // The host's own commands come first.
+        static CommandLine()
+        {
+            Register(typeof(CommandLine).Assembly);
+        }
+
         public static IEnumerable<string> Commands { get { return m_Commands.Keys; } }
 
         public static void Load(string path)

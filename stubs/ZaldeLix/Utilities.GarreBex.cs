@@ -1,9 +1,13 @@
 // Stand-in for the CAD host's managed API: the host's own helpers the ribbon feeds call (command state and
-// undo history of the documents, preview bitmaps kept by handle, reserved names, UCS count, display calls).
+// undo history of the documents, preview bitmaps kept by handle, reserved names, UCS count, display calls), and
+// the host's UNDO n and MREDO n, which the ribbon's undo and redo buttons type. The stand-in keeps the commands'
+// names only: undoing moves a name to the redo list, the drawing itself is not rolled back.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
 using EvnoTec.ZaldeLix.DatabaseServices;
+using EvnoTec.ZaldeLix.EditorInput;
+using EvnoTec.ZaldeLix.Runtime;
 
 namespace EvnoTec.ZaldeLix.ApplicationServices
 {
@@ -44,19 +48,28 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             return active == null ? new DocState() : s_docs[active];
         }
 
-        // U/UNDO take the last command back onto the redo list, REDO/MREDO bring it back; any other command clears redo.
+        // UNDO and MREDO move the names themselves (Undo below); any other command goes onto the undo list and clears redo.
         private static void Ended(DocState state, string name)
         {
             state.Running = Math.Max(0, state.Running - 1);
             string cmd = (name ?? "").ToUpperInvariant();
-            if (cmd == "U" || cmd == "UNDO")
-                Move(state.Undo, state.Redo);
-            else if (cmd == "REDO" || cmd == "MREDO")
-                Move(state.Redo, state.Undo);
-            else
+            if (cmd != "UNDO" && cmd != "MREDO")
             {
                 state.Undo.Add(cmd);
                 state.Redo.Clear();
+            }
+        }
+
+        // Takes the last count commands back onto the redo list, or (redo) brings them back.
+        internal static void Undo(int count, bool redo)
+        {
+            DocState state = Active();
+            for (int i = 0; i < count; i++)
+            {
+                if (redo)
+                    Move(state.Redo, state.Undo);
+                else
+                    Move(state.Undo, state.Redo);
             }
         }
 
@@ -171,6 +184,29 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             IntPtr handle = new IntPtr(s_nextBitmap++);
             s_bitmaps[handle] = bmp;
             return handle;
+        }
+    }
+
+    internal static class HostCommands
+    {
+        [CommandMethod("ZALDELIX", "UNDO", CommandFlags.Modal)]
+        public static void Undo()
+        {
+            Utilities.Undo(Count("Enter the number of operations to undo <1>: "), false);
+        }
+
+        [CommandMethod("ZALDELIX", "MREDO", CommandFlags.Modal)]
+        public static void MRedo()
+        {
+            Utilities.Undo(Count("Enter number of actions <1>: "), true);
+        }
+
+        // The count typed (an empty answer is 1); none when the prompt was cancelled.
+        private static int Count(string message)
+        {
+            PromptResult res = Application.DocumentManager.MdiActiveDocument.Editor.GetString(message);
+            int count;
+            return res.Status != PromptStatus.OK ? 0 : int.TryParse(res.StringResult, out count) ? count : 1;
         }
     }
 

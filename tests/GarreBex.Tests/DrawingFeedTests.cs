@@ -58,8 +58,14 @@ namespace GarreBex.Tests
         // The messages of one idle, but those every idle sends (as numbers: several ids have two names).
         private List<int> Idle()
         {
+            return Heard(Application.RaiseIdle);
+        }
+
+        // The messages heard while something runs (the command line is idle at its prompt), but those of every idle.
+        private List<int> Heard(Action run)
+        {
             m_msgs.Clear();
-            Application.RaiseIdle();
+            run();
             return Ids(m_msgs.Where(m => !s_everyIdle.Contains(m)).ToArray());
         }
 
@@ -237,6 +243,12 @@ namespace GarreBex.Tests
             Assert.Equal("Standard", tables.GetCurTableStyleName());
             tables.SetCurTableStyleId("Parts");
             Assert.Equal("Parts", tables.GetCurTableStyleName());
+
+            ObjectId mleader = Add(new MLeader { MLeaderStyle = Open<DBDictionary>(Db.MLeaderStyleDictionaryId).GetAt("Standard") });
+            Select(mleader);
+            Assert.Equal("Standard", mleaders.GetCurMLeaderStyleName());
+            mleaders.SetCurMLeaderStyleId("Callout");
+            Assert.Equal("Callout", mleaders.GetCurMLeaderStyleName());
         }
 
         [Fact]
@@ -271,11 +283,21 @@ namespace GarreBex.Tests
                 Assert.DoesNotContain((int)MsgType.RIBBON_UNDO_ENABLE, Idle());
                 Application.SendCommandString("FEEDPROMPT *Cancel*");
                 Assert.Equal(new[] { "FEEDTEST" }, undo.GetUndoHistory());
+
+                // the undo button types UNDO 1: the name moves to the redo list, and the ribbon hears of both buttons and,
+                // as the command ends, of the UCS, visual style and circle sides
+                Assert.Equal(Ids(MsgType.RIBBON_REDO_ENABLE, MsgType.RIBBON_UNDO_ENABLE, MsgType.UpdateVisualState, MsgType.UpdateUCSInfoResult,
+                    MsgType.SetCircleSlides), Heard(() => Application.SendCommandString("^C^C_.undo 1")));
+                Assert.Empty(undo.GetUndoHistory());
+                Assert.Equal(new[] { "FEEDTEST" }, undo.GetRedoHistory());
+                Application.SendCommandString("^C^C_.mredo 1");
+                Assert.Equal(new[] { "FEEDTEST" }, undo.GetUndoHistory());
                 Assert.Empty(undo.GetRedoHistory());
             }
             finally
             {
                 undo.SetUndoEnabled(false);
+                undo.SetRedoEnabled(false);
             }
         }
 
