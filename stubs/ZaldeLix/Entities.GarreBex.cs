@@ -9,7 +9,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     public abstract partial class DimStyledEntity : Entity
     {
         private ObjectId m_dimStyle, m_dimtxsty;
-        private double m_dimtxt = 2.5, m_dimscale = 1, m_dimasz = 2.5;
+        private double m_dimtxt = 2.5;
 
         public ObjectId DimensionStyle
         {
@@ -31,16 +31,12 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 DimStyleTableRecord data = new DimStyleTableRecord();
                 data.Dimtxsty = m_dimtxsty;
                 data.Dimtxt = m_dimtxt;
-                data.Dimscale = m_dimscale;
-                data.Dimasz = m_dimasz;
                 return data;
             }
             set
             {
                 m_dimtxsty = value.Dimtxsty;
                 m_dimtxt = value.Dimtxt;
-                m_dimscale = value.Dimscale;
-                m_dimasz = value.Dimasz;
             }
         }
     }

@@ -321,7 +321,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     public partial class DimStyleTableRecord : SymbolTableRecord
     {
         private ObjectId m_dimtxsty;
-        private double m_dimtxt = 2.5, m_dimscale = 1, m_dimasz = 2.5;
+        private double m_dimtxt = 2.5;
 
         public ObjectId Dimtxsty
         {
@@ -333,18 +333,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_dimtxt; }
             set { m_dimtxt = value; }
-        }
-
-        public double Dimscale
-        {
-            get { return m_dimscale; }
-            set { m_dimscale = value; }
-        }
-
-        public double Dimasz
-        {
-            get { return m_dimasz; }
-            set { m_dimasz = value; }
         }
     }
 
