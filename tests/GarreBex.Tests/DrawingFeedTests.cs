@@ -323,6 +323,11 @@ namespace GarreBex.Tests
             }
             Assert.Equal(Ids(MsgType.ObjectInPickfirstModified, MsgType.UpdateTextStyle), Idle());
             Assert.Empty(Idle());
+
+            // the ribbon hides its tabs as an int; the host keeps the variable's own type, which ZwDocNet reads
+            Application.SetSystemVariable("ZWRIBBONTABHIDE", 1);
+            Assert.Equal(Ids(MsgType.SetAllTheTabItemVisible), Idle());
+            Application.SetSystemVariable("ZWRIBBONTABHIDE", 0);
         }
 
         [Fact]

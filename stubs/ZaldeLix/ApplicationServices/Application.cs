@@ -129,6 +129,9 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             object old;
             if (!s_vars.TryGetValue(name, out old))
                 throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput, "Unknown system variable " + name);
+            // A variable keeps its own type, whatever number type it is given.
+            if (value is IConvertible)
+                value = Convert.ChangeType(value, old.GetType(), CultureInfo.InvariantCulture);
             if (Equals(old, value))
                 return;
             s_vars[name] = value;
