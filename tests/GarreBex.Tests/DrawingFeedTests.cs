@@ -14,7 +14,9 @@ namespace GarreBex.Tests
     // The drawing feeds of the ribbon (the *Net classes and ZwDocNet) against the host stand-in: each test works on
     // a new drawing made active while a ZwDocNet listens, and hears the messages the ribbon would get.
     // LayerInfo, LayerMetaInfo, ViewCoord (built by the UCS and view classes' constructors), ViewportListInfo and
-    // ShadeModelInfo hold WPF types, which do not load under Mono: the methods that build them are not run here.
+    // ShadeModelInfo hold WPF types, which do not load under Mono: the methods that build or take them (the layer list,
+    // SetLayer, ModifyLayer, the colour list and setter, every UCS and view method, the viewport and shade-mode lists
+    // with their command strings) are not run here.
     public class DrawingFeedTests : IDisposable, IZwWpfMsg
     {
         private static readonly MsgType[] s_everyIdle = { MsgType.eUpdateCCState, MsgType.eUpdateUndoRedoButton, MsgType.eUpdatePlotButton };
