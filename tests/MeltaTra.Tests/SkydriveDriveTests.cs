@@ -15,6 +15,8 @@ using RalbezoCore.File;
 using Spring.Social.Skydrive.Api;
 using Spring.Social.Skydrive.Api.Impl;
 using Xunit;
+using CloudDeviceTesting;
+using static CloudDeviceTesting.DeviceTestFiles;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
 
@@ -23,8 +25,6 @@ namespace MeltaTra.Tests
     /// <summary>The Skydrive device's jobs, through MeltaTra.Factory, against the local Live stand-in serving a temporary folder.</summary>
     public class SkydriveDriveTests : IDisposable
     {
-        private static readonly DateTime s_seeded = new DateTime(2026, 1, 2, 3, 4, 5, DateTimeKind.Utc);
-
         private readonly string m_work = Path.Combine(Path.GetTempPath(), "meltatra-tests-" + Guid.NewGuid().ToString("N"));
         private readonly LiveService m_service;
         private readonly string m_remote;
@@ -32,23 +32,14 @@ namespace MeltaTra.Tests
         private readonly string m_userToken;
         private readonly string m_refreshToken;
 
-        private class ConfigSection : Dictionary<string, string>, IConfigSectionProtocol
-        {
-            public string GetValue(string name)
-            {
-                string value;
-                return TryGetValue(name, out value) ? value : null;
-            }
-        }
-
         public SkydriveDriveTests()
         {
             m_service = new LiveService(Path.Combine(m_work, "served"));
             SkydriveTemplate.ServiceBaseUrl = m_service.BaseUrl;
             m_remote = Path.Combine(m_service.Root, "cad");
-            Seed("a.txt", "alpha");
-            Seed(Path.Combine("sub", "b.dwg"), "bravo drawing");
-            Seed(Path.Combine("sub", "c.bin"), "not a cared type");
+            Seed(m_remote, "a.txt", "alpha");
+            Seed(m_remote, Path.Combine("sub", "b.dwg"), "bravo drawing");
+            Seed(m_remote, Path.Combine("sub", "c.bin"), "not a cared type");
 
             m_appToken = Path.Combine(m_work, "host.token");
             m_userToken = Path.Combine(m_work, "client.token");
@@ -61,14 +52,6 @@ namespace MeltaTra.Tests
             m_service.Dispose();
             SkydriveTemplate.ServiceBaseUrl = null;
             Directory.Delete(m_work, true);
-        }
-
-        private void Seed(string relPath, string text)
-        {
-            string full = Path.Combine(m_remote, relPath);
-            Directory.CreateDirectory(Path.GetDirectoryName(full));
-            File.WriteAllText(full, text);
-            File.SetLastWriteTimeUtc(full, s_seeded);
         }
 
         private SkydriveDrive CreateDevice(string path = "cad", bool syncDelete = true, string appToken = null)
@@ -106,18 +89,6 @@ namespace MeltaTra.Tests
         private static string[] Names(DirectoryNode dir)
         {
             return dir.GetSubNodes().Select(n => n.Name).OrderBy(n => n, StringComparer.Ordinal).ToArray();
-        }
-
-        private static string ReadAll(IFile file)
-        {
-            try
-            {
-                return new StreamReader(file.OpenForRead(), Encoding.UTF8).ReadToEnd();
-            }
-            finally
-            {
-                file.Close();
-            }
         }
 
         [Fact]
@@ -179,7 +150,7 @@ namespace MeltaTra.Tests
             Assert.False(device.HasFile("a.txt"));
             Assert.Empty(device.RootDirectory.GetSubNodes());
 
-            Seed("k.txt", "kept");
+            Seed(m_remote, "k.txt", "kept");
             SkydriveDrive keeping = Connected(syncDelete: false);
             keeping.DeleteFile("k.txt");
             Thread.Sleep(200);
@@ -194,7 +165,7 @@ namespace MeltaTra.Tests
 
             File.WriteAllText(Path.Combine(m_remote, "new.txt"), "new remotely");
             File.WriteAllText(Path.Combine(m_remote, "a.txt"), "alpha, changed remotely");
-            File.SetLastWriteTimeUtc(Path.Combine(m_remote, "a.txt"), s_seeded.AddHours(1));
+            File.SetLastWriteTimeUtc(Path.Combine(m_remote, "a.txt"), Seeded.AddHours(1));
             File.Delete(Path.Combine(m_remote, "sub", "b.dwg"));
             LetSyncIntervalPass(device);
 

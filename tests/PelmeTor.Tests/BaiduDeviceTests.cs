@@ -10,6 +10,8 @@ using RalbezoCore;
 using RalbezoCore.Device;
 using RalbezoCore.File;
 using Xunit;
+using CloudDeviceTesting;
+using static CloudDeviceTesting.DeviceTestFiles;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
 
@@ -18,8 +20,6 @@ namespace PelmeTor.Tests
     /// <summary>The Baidu device's jobs, through LorraRen.Factory, against the local Baidu stand-in serving a temporary folder.</summary>
     public class BaiduDeviceTests : IDisposable
     {
-        private static readonly DateTime s_seeded = new DateTime(2026, 1, 2, 3, 4, 5, DateTimeKind.Utc);
-
         private readonly string m_work = Path.Combine(Path.GetTempPath(), "pelmetor-tests-" + Guid.NewGuid().ToString("N"));
         private readonly BaiduService m_service;
         private readonly string m_remote;
@@ -27,24 +27,15 @@ namespace PelmeTor.Tests
         private readonly string m_userToken;
         private readonly string m_refreshToken;
 
-        private class ConfigSection : Dictionary<string, string>, IConfigSectionProtocol
-        {
-            public string GetValue(string name)
-            {
-                string value;
-                return TryGetValue(name, out value) ? value : null;
-            }
-        }
-
         public BaiduDeviceTests()
         {
             m_service = new BaiduService(Path.Combine(m_work, "served"));
             BaiduUtility.s_sServiceBaseUrl = m_service.BaseUrl;
             m_remote = Path.Combine(m_service.Root, "apps", "test");
-            Seed("a.txt", "alpha");
-            Seed(Path.Combine("sub", "b.dwg"), "bravo drawing");
-            Seed(Path.Combine("sub", "c.bin"), "not a cared type");
-            Seed("readme", "no extension");
+            Seed(m_remote, "a.txt", "alpha");
+            Seed(m_remote, Path.Combine("sub", "b.dwg"), "bravo drawing");
+            Seed(m_remote, Path.Combine("sub", "c.bin"), "not a cared type");
+            Seed(m_remote, "readme", "no extension");
 
             m_appToken = Path.Combine(m_work, "host.token");
             m_userToken = Path.Combine(m_work, "client.token");
@@ -57,14 +48,6 @@ namespace PelmeTor.Tests
             m_service.Dispose();
             BaiduUtility.s_sServiceBaseUrl = null;
             Directory.Delete(m_work, true);
-        }
-
-        private void Seed(string relPath, string text)
-        {
-            string full = Path.Combine(m_remote, relPath);
-            Directory.CreateDirectory(Path.GetDirectoryName(full));
-            File.WriteAllText(full, text);
-            File.SetLastWriteTimeUtc(full, s_seeded);
         }
 
         private BaiduDevice CreateDevice(bool syncDelete = true, string appToken = null)
@@ -83,18 +66,6 @@ namespace PelmeTor.Tests
             BaiduDevice device = CreateDevice(syncDelete);
             Assert.True(device.Connect());
             return device;
-        }
-
-        private static string ReadAll(IFile file)
-        {
-            try
-            {
-                return new StreamReader(file.OpenForRead(), Encoding.UTF8).ReadToEnd();
-            }
-            finally
-            {
-                file.Close();
-            }
         }
 
         [Fact]
@@ -142,7 +113,7 @@ namespace PelmeTor.Tests
 
             Assert.True(file.Exists);
             Assert.Equal(5, file.Size);
-            Assert.Equal(s_seeded.ToLocalTime(), file.LastModify);
+            Assert.Equal(Seeded.ToLocalTime(), file.LastModify);
             Assert.NotEqual(DateTime.MinValue, file.Creation);
 
             File.Delete(Path.Combine(m_remote, "a.txt"));
@@ -162,7 +133,7 @@ namespace PelmeTor.Tests
             events.Clear();
             File.WriteAllText(Path.Combine(m_remote, "new.txt"), "new remotely");
             File.WriteAllText(Path.Combine(m_remote, "a.txt"), "alpha, changed remotely");
-            File.SetLastWriteTimeUtc(Path.Combine(m_remote, "a.txt"), s_seeded.AddHours(1));
+            File.SetLastWriteTimeUtc(Path.Combine(m_remote, "a.txt"), Seeded.AddHours(1));
             File.Delete(Path.Combine(m_remote, "sub", "b.dwg"));
             device.Pulse();
 
@@ -185,7 +156,7 @@ namespace PelmeTor.Tests
             Assert.False(device.HasFile("a.txt"));
             Assert.Null(device.RootDirectory.GetSubNode("sub"));
 
-            Seed("k.txt", "kept");
+            Seed(m_remote, "k.txt", "kept");
             BaiduDevice keeping = Connected(syncDelete: false);
             keeping.DeleteFile("k.txt");
             Assert.True(File.Exists(Path.Combine(m_remote, "k.txt")));
