@@ -126,9 +126,9 @@ namespace RenviVel
 
 		private void Array_NumberTextChanged(object sender, TextChangedEventArgs e)
 		{
+			ResourceDictionaryShared.UInt32InputTextChangedInternal(sender, e, 1u, uint.MaxValue);
 			if (!m_bInitialized)
 				return;
-			ResourceDictionaryShared.UInt32InputTextChangedInternal(sender, e, 1u, uint.MaxValue);
 			try
 			{
 				switch (cbPolarData.SelectedIndex)
@@ -173,9 +173,9 @@ namespace RenviVel
 
 		private void Array_AngleToFillTextChanged(object sender, TextChangedEventArgs e)
 		{
+			ResourceDictionaryShared.AngleInputTextChangedInternal(sender, e, true, double.MinValue, double.MaxValue);
 			if (!m_bInitialized)
 				return;
-			ResourceDictionaryShared.AngleInputTextChangedInternal(sender, e, true, double.MinValue, double.MaxValue);
 			try
 			{
 				switch (cbPolarData.SelectedIndex)
@@ -209,9 +209,9 @@ namespace RenviVel
 
 		private void Array_AngleBetweenItemsTextChanged(object sender, TextChangedEventArgs e)
 		{
+			ResourceDictionaryShared.UAngleInputTextChangedInternal(sender, e, double.MinValue, double.MaxValue);
 			if (!m_bInitialized)
 				return;
-			ResourceDictionaryShared.UAngleInputTextChangedInternal(sender, e, double.MinValue, double.MaxValue);
 			try
 			{
 				switch (cbPolarData.SelectedIndex)
