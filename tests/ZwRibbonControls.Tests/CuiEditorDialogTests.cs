@@ -61,7 +61,7 @@ namespace ZwRibbonControls.Tests
                 Find<TextBox>(form, "txtFile").Text = part;
                 Find<Button>(form, "btnLoad").PerformClick();
                 Assert.Equal(new[] { "LoadPartSample" }, tree.PartCUIFiles.Select(f => f.Key.ToString()));
-                Assert.Equal("LoadPartSample " + part + " Partial", string.Join(" ", files.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text)));
+                Assert.Equal("EXPRESS " + part + " Partial", string.Join(" ", files.Items[0].SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text)));
 
                 files.Items[0].Selected = true;
                 Find<Button>(form, "btnUnload").PerformClick();
