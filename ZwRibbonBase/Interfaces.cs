@@ -14,7 +14,7 @@ namespace ZwRibbonBase
 
     /// <summary>
     /// The ribbon as the host holds it. The host calls the ribbon's own public members; the CUI editor's
-    /// "save workspace as" dialog calls the two below.
+    /// "save workspace as" dialog calls CurrentWSSaveAs.
     /// </summary>
     public interface IRibbonUI
     {

@@ -94,24 +94,22 @@ namespace ZwRibbonControls.Tests
         }
 
         [Fact]
-        public void WorkspaceSaveAsRefusesAnEmptyOrExistingNameAndSavesUnderANewOne()
+        public void WorkspaceSaveAsRefusesAnEmptyNameAndSavesOverAnExistingOne()
         {
             RecordingRibbon ribbon = new RecordingRibbon();
             using (ZwFrmWSSaveas form = new ZwFrmWSSaveas())
             {
                 form.Ribbon = ribbon;
                 form.Show();
-                foreach (string refused in new[] { "  ", "drafting" })
-                {
-                    Find<TextBox>(form, "txtName").Text = refused;
-                    Find<Button>(form, "btnSave").PerformClick();
-                    Assert.Empty(ribbon.SavedAs);
-                    Assert.NotEqual("", Find<Label>(form, "lblRefused").Text);
-                    Assert.Equal(DialogResult.None, form.DialogResult);
-                }
-                Find<TextBox>(form, "txtName").Text = " Mine ";
+                Find<TextBox>(form, "txtName").Text = "  ";
                 Find<Button>(form, "btnSave").PerformClick();
-                Assert.Equal(new[] { "Mine" }, ribbon.SavedAs);
+                Assert.Empty(ribbon.SavedAs);
+                Assert.NotEqual("", Find<Label>(form, "lblRefused").Text);
+                Assert.Equal(DialogResult.None, form.DialogResult);
+                // the ribbon's CurrentWSSaveAs copies the current workspace over one of that name
+                Find<TextBox>(form, "txtName").Text = " drafting ";
+                Find<Button>(form, "btnSave").PerformClick();
+                Assert.Equal(new[] { "drafting" }, ribbon.SavedAs);
                 Assert.Equal(DialogResult.OK, form.DialogResult);
             }
         }
