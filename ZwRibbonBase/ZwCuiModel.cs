@@ -412,8 +412,14 @@ namespace ZwRibbonBase
             Attrs[sName] = value == null ? string.Empty : value.ToString();
         }
 
+        /// <summary>
+        /// The element's caption (its Text attribute), else its name or its command's name.
+        /// </summary>
         public override string ToString()
         {
+            object text;
+            if (Attrs.TryGetValue("Text", out text) && !string.IsNullOrEmpty(text as string))
+                return (string)text;
             return string.IsNullOrEmpty(Name) ? CmdName : Name;
         }
     }
