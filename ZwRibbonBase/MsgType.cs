@@ -114,7 +114,6 @@ namespace ZwRibbonBase
         ET_UPDATETITLE,
         ET_UPDTAEACTIONMGR,
         EntityItemState,
-        GetBitmapImage,
         ID_RGN_1020,
         MacroImageChanged,
         MacroNameChanged,
@@ -199,6 +198,8 @@ namespace ZwRibbonBase
         RENAMECOMMAND = SubNodeItemRename,
         // an image picked in the image list (name; 1 small, 2 large, 0 both): the property pane sets the command's images
         SELECT_USEFUL_COMMAND = Msg_DoCmd_FileSelectDlg,
+        // a command-list icon the resource centre lacks (lParam: image name): the image list loads it from the file into G_TempImage
+        GetBitmapImage = REFLASH_FILEIMAGE,
         // a tree command changed the shown object (a launcher's command removed, a default workspace set): the pane shows it again
         REFRESHPROPERTY = Msg_DoCmd_Property_Refresh,
         // a workspace is set default / current in the CUI tree: first every workspace item drops the flag
