@@ -53,7 +53,6 @@ namespace ZwRibbonBase
         Msg_DoCmd_ListBoxSelectsChange = 2001006,
         Msg_DoCmd_Property_Refresh = 2001007,
         Msg_DoCmd_Property_Reload = 2001008,
-        Msg_DoCmd_UpdateIconList = 2001009,
         Msg_DoCmd_UpdatePreView = 2001010,
         Msg_From_CustomProperty_ToolBar = 2001011,
         Msg_From_ProFunc_UpdateFile = 2001012,
@@ -200,6 +199,8 @@ namespace ZwRibbonBase
         SELECT_USEFUL_COMMAND = Msg_DoCmd_FileSelectDlg,
         // a command-list icon the resource centre lacks (lParam: image name): the image list loads it from the file into G_TempImage
         GetBitmapImage = REFLASH_FILEIMAGE,
+        // an image name of the command the property pane shows (a tree button's or a listed command's): the image pane shows it
+        Msg_DoCmd_UpdateIconList = REFLASH_CURRENTFILE_IMAGE,
         // a tree command changed the shown object (a launcher's command removed, a default workspace set): the pane shows it again
         REFRESHPROPERTY = Msg_DoCmd_Property_Refresh,
         // a workspace is set default / current in the CUI tree: first every workspace item drops the flag
