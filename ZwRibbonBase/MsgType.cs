@@ -168,7 +168,6 @@ namespace ZwRibbonBase
         Msg_CUI_ToolBar_Changed,
         OneGroupIsDeleted,
         QATCuiFileEdit,
-        ResourceInit,
         eUpdatePlotButton,
         eUpdateUndoRedoButton,
         SetChangedSysVarState,
@@ -201,6 +200,8 @@ namespace ZwRibbonBase
         GetBitmapImage = REFLASH_FILEIMAGE,
         // an image name of the command the property pane shows (a tree button's or a listed command's): the image pane shows it
         Msg_DoCmd_UpdateIconList = REFLASH_CURRENTFILE_IMAGE,
+        // images were imported into the main file's folder (ZwCUIMainTree.ImageImport): the image list loads the new ones
+        ResourceInit = ADDDATA_FROM_SETUPFILE,
         // a tree command changed the shown object (a launcher's command removed, a default workspace set): the pane shows it again
         REFRESHPROPERTY = Msg_DoCmd_Property_Refresh,
         // a workspace is set default / current in the CUI tree: first every workspace item drops the flag
