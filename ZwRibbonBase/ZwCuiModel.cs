@@ -947,9 +947,17 @@ namespace ZwRibbonBase
                 UID = NewUID();
         }
 
+        /// <summary>
+        /// The name, marked as the default and as the current workspace where it is (the CUI tree's label).
+        /// </summary>
         public override string ToString()
         {
-            return Name.sText;
+            string sText = Name.sText;
+            if (string.Compare(DefaultWorkspace, "true", true) == 0)
+                sText += " " + ZwWpfHelp.m_ResCenter.GetResource("ID_RBWS_DEFAULT");
+            if (bIsCurrent)
+                sText += " " + ZwWpfHelp.m_ResCenter.GetResource("ID_RBWS_CURRENT");
+            return sText;
         }
     }
 
