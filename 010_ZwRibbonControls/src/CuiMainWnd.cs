@@ -81,6 +81,7 @@ namespace ZwRibbonControls
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            m_MsgCenter.SubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.SubscribeMsg(this, nId);
@@ -125,6 +126,7 @@ namespace ZwRibbonControls
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.UnSubscribeMsg(this, nId);
@@ -368,6 +370,17 @@ namespace ZwRibbonControls
                 case MsgType.Msg_Reset_CUS_Extends:
                     m_Extends.Text = wParam as string;
                     break;
+                case MsgType.Msg_CUIList_RefreshButtonPic:
+                    {
+                        // the command's image was picked: its row draws its icon again
+                        ListBoxItem item = FindCommand(wParam);
+                        if (item != null)
+                        {
+                            item.Content = null;
+                            item.Content = wParam;
+                        }
+                        break;
+                    }
                 default:
                     break;
             }
