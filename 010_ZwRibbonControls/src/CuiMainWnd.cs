@@ -337,6 +337,9 @@ namespace ZwRibbonControls
                         if ((CurrentFile as ZwCUIFile).m_MenuGroup.MacroGroup.Exists(g => g.Macros.Contains(macro)))
                         {
                             AddCommand(macro);
+                            // selected, it goes to the property pane, which puts the cursor in its Name
+                            m_lstCommand.SelectedIndex = m_lstCommand.Items.Count - 1;
+                            m_lstCommand.ScrollIntoView(m_lstCommand.SelectedItem);
                             SendMessage(this, null, MsgType.SETFILEMODIFIED, null, null);
                         }
                     }
