@@ -202,10 +202,12 @@ namespace ZwRibbonControls
             }
             else
             {
-                root = new ZwRootNode(file);
+                // the enterprise file in full, read only; a partial file in 011's partial form
+                root = new ZwRootNode(file, (file as ZwCUIFile).IsEnterprise ? 0 : 1);
             }
             m_RootItem = new ZwTreeViewItem();
             m_RootItem.Root = m_Tree;
+            m_RootItem.IsReadOnly = (file as ZwCUIFile).IsEnterprise;
             m_Tree.Items.Add(m_RootItem);
             m_RootItem.Init(root);
             m_RootItem.IsExpanded = true;

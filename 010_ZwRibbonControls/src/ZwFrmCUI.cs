@@ -8,7 +8,7 @@ using GarreBex;
 namespace ZwRibbonControls
 {
     /// <summary>
-    /// The CUI editor dialog: it hosts CuiMainWnd. OK saves the edited files; bModiFied tells the caller
+    /// The CUI editor dialog: it hosts CuiMainWnd. OK saves the edited files but the enterprise file (read only); bModiFied tells the caller
     /// whether anything was edited (OK: rebuild the ribbon, Cancel: reload the files).
     /// </summary>
     public class ZwFrmCUI : Form, IZwWpfMsg
@@ -96,7 +96,10 @@ namespace ZwRibbonControls
             {
                 foreach (KeyValuePair<ICUIFile, string> file in m_MainTree.CUIFiles)
                 {
-                    file.Key.Save(file.Value);
+                    if (file.Key != m_MainTree.EnterpriseCuiFile)
+                    {
+                        file.Key.Save(file.Value);
+                    }
                 }
             }
             DialogResult = DialogResult.OK;
