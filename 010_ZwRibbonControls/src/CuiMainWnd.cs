@@ -148,6 +148,7 @@ namespace ZwRibbonControls
             {
                 UnInitItem(m_RootItem);
                 m_Tree.Items.Clear();
+                m_Tree.ClearItems();
                 m_RootItem = null;
             }
         }

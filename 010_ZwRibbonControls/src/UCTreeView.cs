@@ -112,6 +112,15 @@ namespace ZwRibbonControls
             m_Items.Clear();
         }
 
+        /// <summary>
+        /// Forgets the items of the tree shown before (Find searches the items the tree was told of).
+        /// </summary>
+        public void ClearItems()
+        {
+            m_Items.Clear();
+            m_selected = null;
+        }
+
         void UCTreeView_PreviewMouseLeftButtonUp(object sender, MouseButtonEventArgs e)
         {
         }

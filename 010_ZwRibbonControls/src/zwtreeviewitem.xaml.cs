@@ -1295,6 +1295,7 @@ namespace ZwRibbonControls
         private ContextMenu ItemRootContextMenu()
         {
             ContextMenu contextMenu = new ContextMenu();
+            ZwUCHelp.CreateMenuItem(EnumContextMenu.FIND, ref contextMenu, this);
             this.ContextMenu = contextMenu;
             return contextMenu;
         }
