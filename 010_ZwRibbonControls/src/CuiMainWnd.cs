@@ -26,6 +26,8 @@ namespace ZwRibbonControls
         // the property grid's note on the shown command (a command the edition does not provide)
         private TextBlock m_Extends = new TextBlock() { Foreground = System.Windows.Media.Brushes.Red, TextWrapping = TextWrapping.Wrap };
         private ZwTreeViewItem m_RootItem;
+        // the contents of the workspace being customised (ZwCUIMainTree.GetWSTreeNode, ZwTreeViewItem.Init_WS)
+        private TreeView m_WSTree = new TreeView() { Visibility = Visibility.Collapsed };
         private Point m_DragStart;
         private DataTemplate m_CommandTemplate = new DataTemplate();
         // a tree item or a command was copied (menu, Ctrl+C, command list)
@@ -52,6 +54,8 @@ namespace ZwRibbonControls
             DockPanel.SetDock(m_Information, Dock.Top);
             DockPanel.SetDock(m_ButtonImage, Dock.Bottom);
             right.Children.Add(m_Information);
+            DockPanel.SetDock(m_WSTree, Dock.Top);
+            right.Children.Add(m_WSTree);
             DockPanel.SetDock(m_Extends, Dock.Bottom);
             right.Children.Add(m_Extends);
             right.Children.Add(m_ButtonImage);
@@ -82,6 +86,8 @@ namespace ZwRibbonControls
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
+            m_MsgCenter.SubscribeMsg(this, MsgType.CUSTOMERWORKSPACESQUIENCE);
+            m_MsgCenter.SubscribeMsg(this, MsgType.QUITWORKSPACESQUIENCE);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.SubscribeMsg(this, nId);
@@ -127,6 +133,8 @@ namespace ZwRibbonControls
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.CUSTOMERWORKSPACESQUIENCE);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.QUITWORKSPACESQUIENCE);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.UnSubscribeMsg(this, nId);
@@ -144,6 +152,7 @@ namespace ZwRibbonControls
 
         private void ClearTree()
         {
+            ClearWSTree();
             if (m_RootItem != null)
             {
                 UnInitItem(m_RootItem);
@@ -151,6 +160,29 @@ namespace ZwRibbonControls
                 m_Tree.ClearItems();
                 m_RootItem = null;
             }
+        }
+
+        private void ClearWSTree()
+        {
+            foreach (ZwTreeViewItem item in m_WSTree.Items)
+            {
+                UnInitItem(item);
+            }
+            m_WSTree.Items.Clear();
+            m_WSTree.Visibility = Visibility.Collapsed;
+        }
+
+        // an item of the workspace's contents, with its sub-items
+        private static ZwTreeViewItem NewWSItem(INode node)
+        {
+            ZwTreeViewItem item = new ZwTreeViewItem();
+            item.Init_WS(node);
+            foreach (INode sub in node.GetSubNode())
+            {
+                item.Items.Add(NewWSItem(sub));
+            }
+            item.IsExpanded = true;
+            return item;
         }
 
         private static void UnInitItem(ZwTreeViewItem item)
@@ -375,6 +407,15 @@ namespace ZwRibbonControls
                     break;
                 case MsgType.Msg_Reset_CUS_Extends:
                     m_Extends.Text = wParam as string;
+                    break;
+                case MsgType.CUSTOMERWORKSPACESQUIENCE:
+                    // a workspace is customised: its contents are shown until Finish Customizing
+                    ClearWSTree();
+                    m_WSTree.Items.Add(NewWSItem(m_MainTree.GetWSTreeNode(wParam as ZwCUIWorkSpace)));
+                    m_WSTree.Visibility = Visibility.Visible;
+                    break;
+                case MsgType.QUITWORKSPACESQUIENCE:
+                    ClearWSTree();
                     break;
                 case MsgType.Msg_CUIList_RefreshButtonPic:
                     {
