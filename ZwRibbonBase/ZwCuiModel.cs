@@ -412,8 +412,14 @@ namespace ZwRibbonBase
             Attrs[sName] = value == null ? string.Empty : value.ToString();
         }
 
+        /// <summary>
+        /// The element's caption (its Text attribute), else its name or its command's name.
+        /// </summary>
         public override string ToString()
         {
+            object text;
+            if (Attrs.TryGetValue("Text", out text) && !string.IsNullOrEmpty(text as string))
+                return (string)text;
             return string.IsNullOrEmpty(Name) ? CmdName : Name;
         }
     }
@@ -941,9 +947,17 @@ namespace ZwRibbonBase
                 UID = NewUID();
         }
 
+        /// <summary>
+        /// The name, marked as the default and as the current workspace where it is (the CUI tree's label).
+        /// </summary>
         public override string ToString()
         {
-            return Name.sText;
+            string sText = Name.sText;
+            if (string.Compare(DefaultWorkspace, "true", true) == 0)
+                sText += " " + ZwWpfHelp.m_ResCenter.GetResource("ID_RBWS_DEFAULT");
+            if (bIsCurrent)
+                sText += " " + ZwWpfHelp.m_ResCenter.GetResource("ID_RBWS_CURRENT");
+            return sText;
         }
     }
 

@@ -26,6 +26,8 @@ namespace ZwRibbonControls
         // the property grid's note on the shown command (a command the edition does not provide)
         private TextBlock m_Extends = new TextBlock() { Foreground = System.Windows.Media.Brushes.Red, TextWrapping = TextWrapping.Wrap };
         private ZwTreeViewItem m_RootItem;
+        // the contents of the workspace being customised (ZwCUIMainTree.GetWSTreeNode, ZwTreeViewItem.Init_WS)
+        private TreeView m_WSTree = new TreeView() { Visibility = Visibility.Collapsed };
         private Point m_DragStart;
         private DataTemplate m_CommandTemplate = new DataTemplate();
         // a tree item or a command was copied (menu, Ctrl+C, command list)
@@ -52,6 +54,8 @@ namespace ZwRibbonControls
             DockPanel.SetDock(m_Information, Dock.Top);
             DockPanel.SetDock(m_ButtonImage, Dock.Bottom);
             right.Children.Add(m_Information);
+            DockPanel.SetDock(m_WSTree, Dock.Top);
+            right.Children.Add(m_WSTree);
             DockPanel.SetDock(m_Extends, Dock.Bottom);
             right.Children.Add(m_Extends);
             right.Children.Add(m_ButtonImage);
@@ -81,6 +85,9 @@ namespace ZwRibbonControls
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.SubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            m_MsgCenter.SubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
+            m_MsgCenter.SubscribeMsg(this, MsgType.CUSTOMERWORKSPACESQUIENCE);
+            m_MsgCenter.SubscribeMsg(this, MsgType.QUITWORKSPACESQUIENCE);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.SubscribeMsg(this, nId);
@@ -125,6 +132,9 @@ namespace ZwRibbonControls
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_TabPanelOperatorSetup);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_LibraryRemoveMacro);
             m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_Reset_CUS_Extends);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.Msg_CUIList_RefreshButtonPic);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.CUSTOMERWORKSPACESQUIENCE);
+            m_MsgCenter.UnSubscribeMsg(this, MsgType.QUITWORKSPACESQUIENCE);
             foreach (MsgType nId in m_CopyMessages)
             {
                 m_MsgCenter.UnSubscribeMsg(this, nId);
@@ -142,12 +152,37 @@ namespace ZwRibbonControls
 
         private void ClearTree()
         {
+            ClearWSTree();
             if (m_RootItem != null)
             {
                 UnInitItem(m_RootItem);
                 m_Tree.Items.Clear();
+                m_Tree.ClearItems();
                 m_RootItem = null;
             }
+        }
+
+        private void ClearWSTree()
+        {
+            foreach (ZwTreeViewItem item in m_WSTree.Items)
+            {
+                UnInitItem(item);
+            }
+            m_WSTree.Items.Clear();
+            m_WSTree.Visibility = Visibility.Collapsed;
+        }
+
+        // an item of the workspace's contents, with its sub-items
+        private static ZwTreeViewItem NewWSItem(INode node)
+        {
+            ZwTreeViewItem item = new ZwTreeViewItem();
+            item.Init_WS(node);
+            foreach (INode sub in node.GetSubNode())
+            {
+                item.Items.Add(NewWSItem(sub));
+            }
+            item.IsExpanded = true;
+            return item;
         }
 
         private static void UnInitItem(ZwTreeViewItem item)
@@ -200,10 +235,12 @@ namespace ZwRibbonControls
             }
             else
             {
-                root = new ZwRootNode(file);
+                // the enterprise file in full, read only; a partial file in 011's partial form
+                root = new ZwRootNode(file, (file as ZwCUIFile).IsEnterprise ? 0 : 1);
             }
             m_RootItem = new ZwTreeViewItem();
             m_RootItem.Root = m_Tree;
+            m_RootItem.IsReadOnly = (file as ZwCUIFile).IsEnterprise;
             m_Tree.Items.Add(m_RootItem);
             m_RootItem.Init(root);
             m_RootItem.IsExpanded = true;
@@ -335,6 +372,9 @@ namespace ZwRibbonControls
                         if ((CurrentFile as ZwCUIFile).m_MenuGroup.MacroGroup.Exists(g => g.Macros.Contains(macro)))
                         {
                             AddCommand(macro);
+                            // selected, it goes to the property pane, which puts the cursor in its Name
+                            m_lstCommand.SelectedIndex = m_lstCommand.Items.Count - 1;
+                            m_lstCommand.ScrollIntoView(m_lstCommand.SelectedItem);
                             SendMessage(this, null, MsgType.SETFILEMODIFIED, null, null);
                         }
                     }
@@ -368,6 +408,26 @@ namespace ZwRibbonControls
                 case MsgType.Msg_Reset_CUS_Extends:
                     m_Extends.Text = wParam as string;
                     break;
+                case MsgType.CUSTOMERWORKSPACESQUIENCE:
+                    // a workspace is customised: its contents are shown until Finish Customizing
+                    ClearWSTree();
+                    m_WSTree.Items.Add(NewWSItem(m_MainTree.GetWSTreeNode(wParam as ZwCUIWorkSpace)));
+                    m_WSTree.Visibility = Visibility.Visible;
+                    break;
+                case MsgType.QUITWORKSPACESQUIENCE:
+                    ClearWSTree();
+                    break;
+                case MsgType.Msg_CUIList_RefreshButtonPic:
+                    {
+                        // the command's image was picked: its row draws its icon again
+                        ListBoxItem item = FindCommand(wParam);
+                        if (item != null)
+                        {
+                            item.Content = null;
+                            item.Content = wParam;
+                        }
+                        break;
+                    }
                 default:
                     break;
             }
