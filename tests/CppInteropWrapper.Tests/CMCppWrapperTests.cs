@@ -7,6 +7,7 @@ using EvnoTec.ZaldeLix.ApplicationServices;
 using EvnoTec.ZaldeLix.DatabaseServices;
 using EvnoTec.ZaldeLix.Runtime;
 using Xunit;
+using ZwRibbonBase;
 
 namespace CppInteropWrapper.Tests
 {
@@ -21,8 +22,19 @@ namespace CppInteropWrapper.Tests
         }
     }
 
-    public class CMCppWrapperTests
+    public class CMCppWrapperTests : IZwWpfMsg
     {
+        private readonly List<MsgType> m_msgs = new List<MsgType>();
+
+        public void SendMessage(object sender, object oTarget, MsgType nId, object wParam, object lParam) { }
+
+        public void PostMessage(object sender, object oTarget, MsgType nId, object wParam, object lParam) { }
+
+        public void OnMessage(MsgType nId, object wParam, object lParam)
+        {
+            m_msgs.Add(nId);
+        }
+
         private static string NewDrawing(string name)
         {
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + "-" + name + ".dwg");
@@ -90,6 +102,24 @@ namespace CppInteropWrapper.Tests
             {
                 Assert.Equal(int.MinValue, wrapper.GetCurrentAuthType());
             }
+        }
+
+        [Fact]
+        public void HostDocumentEventsReachTheRibbonsMessageBus()
+        {
+            MsgType[] docMessages = { MsgType.AC_DOC_ACTIVATED, MsgType.AC_DOC_CHANGED, MsgType.AC_DOC_DESTROYED };
+            foreach (MsgType nId in docMessages)
+                ZwWpfHelp.m_MsgCenter.SubscribeMsg(this, nId);
+            using (CMCppWrapper wrapper = new CMCppWrapper())
+            {
+                Document doc = Application.DocumentManager.Add();
+                Application.DocumentManager.Close(doc);
+            }
+            Application.DocumentManager.Add();
+            foreach (MsgType nId in docMessages)
+                ZwWpfHelp.m_MsgCenter.UnSubscribeMsg(this, nId);
+
+            Assert.Equal(new List<MsgType> { MsgType.AC_DOC_ACTIVATED, MsgType.AC_DOC_DESTROYED, MsgType.AC_DOC_ACTIVATED, MsgType.AC_DOC_CHANGED }, m_msgs);
         }
     }
 }

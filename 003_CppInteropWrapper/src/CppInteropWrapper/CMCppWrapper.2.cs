@@ -2,10 +2,13 @@ using System;
 using System.Runtime.InteropServices;
 using EvnoTec.ZaldeLix.ApplicationServices;
 using EvnoTec.ZaldeLix.Runtime;
+using ZwRibbonBase;
 
 namespace CppInteropWrapper
 {
-    // The wrapper's own native object: one, shared by every wrapper, until one of them is disposed.
+    // The wrapper's own native object: one, shared by every wrapper, until one of them is disposed. While it lives,
+    // the host's document events reach the ribbon's message bus: a drawing made active, one about to close (the
+    // combos let go of it) and, once it is closed, the change of drawings (the combos read the active one again).
     internal struct CUnmanagedClass
     {
     }
@@ -13,12 +16,18 @@ namespace CppInteropWrapper
     public unsafe partial class CMCppWrapper
     {
         private static CUnmanagedClass* s_pUnmanagedObj;
+        private static readonly DocumentCollectionEventHandler s_docActivated = (sender, e) => SendRibbonMessage(MsgType.AC_DOC_ACTIVATED);
+        private static readonly DocumentCollectionEventHandler s_docToBeDestroyed = (sender, e) => SendRibbonMessage(MsgType.AC_DOC_DESTROYED);
+        private static readonly DocumentCollectionEventHandler s_docDestroyed = (sender, e) => SendRibbonMessage(MsgType.AC_DOC_CHANGED);
 
         private static CUnmanagedClass* CreateUnmanagedObject()
         {
             if (s_pUnmanagedObj == null)
             {
                 s_pUnmanagedObj = (CUnmanagedClass*)Marshal.AllocHGlobal(sizeof(CUnmanagedClass)).ToPointer();
+                Application.DocumentManager.DocumentActivated += s_docActivated;
+                Application.DocumentManager.DocumentToBeDestroyed += s_docToBeDestroyed;
+                Application.DocumentManager.DocumentDestroyed += s_docDestroyed;
             }
             return s_pUnmanagedObj;
         }
@@ -28,7 +37,14 @@ namespace CppInteropWrapper
             {
                 Marshal.FreeHGlobal((IntPtr)s_pUnmanagedObj);
                 s_pUnmanagedObj = null;
+                Application.DocumentManager.DocumentActivated -= s_docActivated;
+                Application.DocumentManager.DocumentToBeDestroyed -= s_docToBeDestroyed;
+                Application.DocumentManager.DocumentDestroyed -= s_docDestroyed;
             }
+        }
+        private static void SendRibbonMessage(MsgType eType)
+        {
+            ZwWpfHelp.m_MsgCenter.SendMessage(null, null, eType, null, null);
         }
         private static int CallgetFirstOpenedDocPositioin()
         {
