@@ -531,11 +531,11 @@ namespace ZwRibbonControls {
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_ACTIVATED);
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_CHANGED);
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_DESTROYED);
-                this.m_MsgCenter.RegistObject(pLayerCombo, 2002100, 2002108);
+                this.m_MsgCenter.RegistObject(pLayerCombo, 2002000, 2002108);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_ACTIVATED);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_CHANGED);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_DESTROYED);
-                pLayerCombo.SetRegMessage(2002100, 2002108);
+                pLayerCombo.SetRegMessage(2002000, 2002108);
                 pLayerCombo.Width = string.IsNullOrEmpty(strMinWidth) ? 150 : Convert.ToInt32(strMinWidth);
                 pLayerCombo.Height = 22;
                 pLayerCombo.Margin = new Thickness(1);
