@@ -511,6 +511,14 @@ namespace ZwRibbonControls {
                         ZwRibbonBase.ZwWpfHelp.G_TempImage = this.GetImageFromFile(lParam.ToString());
                     }
                     break;
+                case (ZwRibbonBase.MsgType)0xF0A2: // the context menu's "Minimize the Ribbon": checked, the ribbon is minimized
+                    this.Ribbon.IsMinimized = (bool)wParam;
+                    if (string.Compare(this.Ribbon.ZwIsClassic, "ribbon", true) == 0) {
+                        wrapperObj.SetRibbonMinimize(this.Ribbon.IsMinimized ? 0xff02 : 0xff01);
+                    } else if (string.Compare(this.Ribbon.ZwIsClassic, "both", true) == 0) {
+                        wrapperObj.SetRibbonMinimize(this.Ribbon.IsMinimized ? 0xff05 : 0xff04);
+                    }
+                    break;
                 default:
                     break;
             }

@@ -89,7 +89,7 @@ namespace ZwRibbonControls
             MsgType.AC_PC_RIBBON_SHOW_MENU, MsgType.AC_PC_ACTIVE_CUISUB, MsgType.RIBBON_CMD_UPDATE,
             MsgType.AC_PC_RIBBON_CONTEXTTYPE_CHANGE, MsgType.AC_COMMAND_SHOW_SETTINGS, MsgType.RIBBON_CTRL_SET_ENABLE,
             MsgType.RIBBON_UPDATE, MsgType.AC_PC_QUICK_CMD, MsgType.AC_PC_COMMAND_RIBBON_UPDATE_SEPARTOR,
-            MsgType.AC_PC_COMMAND_RIBBON_IMG,
+            MsgType.AC_PC_COMMAND_RIBBON_IMG, (MsgType)0xF0A2,
         };
         #endregion
 
