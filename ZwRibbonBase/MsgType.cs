@@ -174,7 +174,6 @@ namespace ZwRibbonBase
         eUpdatePlotButton,
         eUpdateUndoRedoButton,
         SetChangedSysVarState,
-        SetToolbarAndLeftPanelVisible,
         SetAllTheTabItemVisible,
         RefFrame,
         DocumentToBeDestroyed,
@@ -196,6 +195,8 @@ namespace ZwRibbonBase
         SetCurSysVarButtonState = RIBBON_UPDATE_TOGGLE_BUTTONS,
         MsgShowCUIEditor = AC_PC_IS_HAVING_DOCUMENT,
         MsgSelectWorkSpace = AC_COMMAND_SHOW_SETTINGS,
+        // ZWAPPPLUSHIDE changed (1 hide, 0 show): the ribbon hides or shows its App+ tab
+        SetToolbarAndLeftPanelVisible = AC_PC_HIDEOREXPANDRIBBON,
         RENAMECOMMAND = SubNodeItemRename,
         // an image picked in the image list (name; 1 small, 2 large, 0 both): the property pane sets the command's images
         SELECT_USEFUL_COMMAND = Msg_DoCmd_FileSelectDlg,

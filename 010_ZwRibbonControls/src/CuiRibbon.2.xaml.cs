@@ -519,6 +519,24 @@ namespace ZwRibbonControls {
                         wrapperObj.SetRibbonMinimize(this.Ribbon.IsMinimized ? 0xff05 : 0xff04);
                     }
                     break;
+                case ZwRibbonBase.MsgType.SetAllTheTabItemVisible: {
+                    // tabs collapsed for another reason (the App+ tab, contextual tabs) stay as they are
+                    bool bHide = (int)wParam == 1;
+                    foreach (EvnoTec.Controls.ZwRibbon.RibbonTab pTab in this.GetTabs(this._ribbon)) {
+                        if (pTab.Visibility == (bHide ? Visibility.Visible : Visibility.Hidden)) {
+                            pTab.Visibility = bHide ? Visibility.Hidden : Visibility.Visible;
+                        }
+                    }
+                    break;
+                }
+                case ZwRibbonBase.MsgType.MSG_SET_SPLITBUTTON_ARROW:
+                    this.m_sysVarButtons[lParam.ToString()] = wParam as EvnoTec.Controls.ZwRibbon.RibbonSplitButton;
+                    break;
+                case ZwRibbonBase.MsgType.SetChangedSysVarState:
+                    if (lParam != null && this.m_sysVarButtons.ContainsKey(lParam.ToString())) {
+                        this.m_sysVarButtons[lParam.ToString()].IsChecked = Convert.ToInt32(wParam) != 0;
+                    }
+                    break;
                 default:
                     break;
             }

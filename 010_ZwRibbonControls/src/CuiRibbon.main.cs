@@ -56,6 +56,8 @@ namespace ZwRibbonControls
         private RibbonSplitButton m_qtRedo;
         private List<object> m_tilemodeButtons;
         private List<RibbonToggleButton> m_toggleButtons;
+        // the split buttons that show a system variable's state, by UID
+        private Dictionary<string, RibbonSplitButton> m_sysVarButtons = new Dictionary<string, RibbonSplitButton>(StringComparer.OrdinalIgnoreCase);
 
         // the custom controls
         private List<ComboBoxBase> m_ComboBoxControls = new List<ComboBoxBase>();
@@ -89,7 +91,8 @@ namespace ZwRibbonControls
             MsgType.AC_PC_RIBBON_SHOW_MENU, MsgType.AC_PC_ACTIVE_CUISUB, MsgType.RIBBON_CMD_UPDATE,
             MsgType.AC_PC_RIBBON_CONTEXTTYPE_CHANGE, MsgType.AC_COMMAND_SHOW_SETTINGS, MsgType.RIBBON_CTRL_SET_ENABLE,
             MsgType.RIBBON_UPDATE, MsgType.AC_PC_QUICK_CMD, MsgType.AC_PC_COMMAND_RIBBON_UPDATE_SEPARTOR,
-            MsgType.AC_PC_COMMAND_RIBBON_IMG, (MsgType)0xF0A2,
+            MsgType.AC_PC_COMMAND_RIBBON_IMG, (MsgType)0xF0A2, MsgType.SetAllTheTabItemVisible, MsgType.MSG_SET_SPLITBUTTON_ARROW,
+            MsgType.SetChangedSysVarState,
         };
         #endregion
 
@@ -162,6 +165,7 @@ namespace ZwRibbonControls
             m_OtherCustomControls.Clear();
             m_tilemodeButtons = null;
             m_toggleButtons = null;
+            m_sysVarButtons.Clear();
             m_syncBtn = null;
             m_qtUndo = null;
             m_qtRedo = null;
