@@ -78,7 +78,7 @@ namespace ZwRibbonControls
             ZwWpfHelp.m_MsgCenter.RegistObject((object)this, iMinRegMessage, iMaxRegMessage);
         }
 
-        protected void RaiseEvent(EnumEvent eEvent, ZwWpfEventArgs e)
+        public void RaiseEvent(EnumEvent eEvent, ZwWpfEventArgs e)
         {
             ZwEventHandle handle = null;
             switch (eEvent)

@@ -259,6 +259,7 @@ namespace ZwRibbonControls
             }
             else if (ui.GetType().IsSubclassOf(typeof(ComboBoxBase)))
             {
+                (ui as ComboBoxBase).RaiseEvent(EnumEvent.DestroyEvent, new ZwWpfEventArgs(null));
                 (ui as ComboBoxBase).Items.Clear();
             }
             else if (ui.GetType().IsSubclassOf(typeof(ListBoxBase)))

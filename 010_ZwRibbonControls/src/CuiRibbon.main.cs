@@ -152,6 +152,11 @@ namespace ZwRibbonControls
             m_bIsRibbon = pWS.IsRibbonWorkspace();
 
             UnRegMessage();
+            RemoveAllItem(_ribbon);
+            if (_ribbon.QuickAccessToolBar != null)
+            {
+                _ribbon.QuickAccessToolBar.Items.Clear();
+            }
             foreach (ComboBoxBase comboBox in m_ComboBoxControls)
             {
                 comboBox.Items.Clear();
@@ -173,12 +178,6 @@ namespace ZwRibbonControls
             m_TabTableCell = null;
             m_pCurTab = null;
             m_EditionHidden.Clear();
-
-            RemoveAllItem(_ribbon);
-            if (_ribbon.QuickAccessToolBar != null)
-            {
-                _ribbon.QuickAccessToolBar.Items.Clear();
-            }
 
             ZwRibbonMenu pMenu = pCuiWS.GetRibbonMenu() as ZwRibbonMenu;
             if (pMenu == null)
