@@ -1,6 +1,7 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Interop;
 using Application = EvnoTec.ZaldeLix.ApplicationServices.Application;
 using GarreBex;
 using ZwRibbonBase;
@@ -9,8 +10,9 @@ using ZwRibbonControls;
 namespace ZwRibbonExample
 {
     // Usage: ZwRibbonExample <main.cuix>
-    // Does the CAD host's part: opens a drawing, loads the main CUI file into the main tree, shows a window with
-    // the application ribbon and builds the ribbon from the current workspace.
+    // Does the CAD host's part: loads the main CUI file into the main tree, shows a window with the application
+    // ribbon, builds the ribbon from the current workspace and then opens a drawing, raises Idle while the window is
+    // idle and gives the ribbon the drawing's title once the window is laid out.
     public static class Program
     {
         [STAThread]
@@ -27,7 +29,6 @@ namespace ZwRibbonExample
                 Console.Error.WriteLine("cannot load " + args[0]);
                 return 1;
             }
-            Application.DocumentManager.Add();
 
             CuiRibbon ribbon = new CuiRibbon(mainTree);
             DockPanel panel = new DockPanel();
@@ -41,7 +42,9 @@ namespace ZwRibbonExample
             window.Content = panel;
 
             ribbon.InitRibbon(mainTree.GetCurrentWS(), true);
-            ribbon.SetChildTitle(Application.DocumentManager.MdiActiveDocument.Name);
+            Application.DocumentManager.Add();
+            ComponentDispatcher.ThreadIdle += delegate { Application.RaiseIdle(); };
+            window.Loaded += delegate { ribbon.SetChildTitle(Application.DocumentManager.MdiActiveDocument.Name); };
             new System.Windows.Application().Run(window);
             return 0;
         }
