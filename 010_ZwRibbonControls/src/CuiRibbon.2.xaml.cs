@@ -511,6 +511,32 @@ namespace ZwRibbonControls {
                         ZwRibbonBase.ZwWpfHelp.G_TempImage = this.GetImageFromFile(lParam.ToString());
                     }
                     break;
+                case (ZwRibbonBase.MsgType)0xF0A2: // the context menu's "Minimize the Ribbon": checked, the ribbon is minimized
+                    this.Ribbon.IsMinimized = (bool)wParam;
+                    if (string.Compare(this.Ribbon.ZwIsClassic, "ribbon", true) == 0) {
+                        wrapperObj.SetRibbonMinimize(this.Ribbon.IsMinimized ? 0xff02 : 0xff01);
+                    } else if (string.Compare(this.Ribbon.ZwIsClassic, "both", true) == 0) {
+                        wrapperObj.SetRibbonMinimize(this.Ribbon.IsMinimized ? 0xff05 : 0xff04);
+                    }
+                    break;
+                case ZwRibbonBase.MsgType.SetAllTheTabItemVisible: {
+                    // tabs collapsed for another reason (the App+ tab, contextual tabs) stay as they are
+                    bool bHide = (int)wParam == 1;
+                    foreach (EvnoTec.Controls.ZwRibbon.RibbonTab pTab in this.GetTabs(this._ribbon)) {
+                        if (pTab.Visibility == (bHide ? Visibility.Visible : Visibility.Hidden)) {
+                            pTab.Visibility = bHide ? Visibility.Hidden : Visibility.Visible;
+                        }
+                    }
+                    break;
+                }
+                case ZwRibbonBase.MsgType.MSG_SET_SPLITBUTTON_ARROW:
+                    this.m_sysVarButtons[lParam.ToString()] = wParam as EvnoTec.Controls.ZwRibbon.RibbonSplitButton;
+                    break;
+                case ZwRibbonBase.MsgType.SetChangedSysVarState:
+                    if (lParam != null && this.m_sysVarButtons.ContainsKey(lParam.ToString())) {
+                        this.m_sysVarButtons[lParam.ToString()].IsChecked = Convert.ToInt32(wParam) != 0;
+                    }
+                    break;
                 default:
                     break;
             }
@@ -531,11 +557,11 @@ namespace ZwRibbonControls {
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_ACTIVATED);
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_CHANGED);
                 this.m_MsgCenter.SubscribeMsg(pLayerCombo, ZwRibbonBase.MsgType.AC_DOC_DESTROYED);
-                this.m_MsgCenter.RegistObject(pLayerCombo, 2002100, 2002108);
+                this.m_MsgCenter.RegistObject(pLayerCombo, 2002000, 2002108);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_ACTIVATED);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_CHANGED);
                 pLayerCombo.AddSubMessage(ZwRibbonBase.MsgType.AC_DOC_DESTROYED);
-                pLayerCombo.SetRegMessage(2002100, 2002108);
+                pLayerCombo.SetRegMessage(2002000, 2002108);
                 pLayerCombo.Width = string.IsNullOrEmpty(strMinWidth) ? 150 : Convert.ToInt32(strMinWidth);
                 pLayerCombo.Height = 22;
                 pLayerCombo.Margin = new Thickness(1);
