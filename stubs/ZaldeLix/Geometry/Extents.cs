@@ -32,13 +32,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             AddPoint(e.m_max);
         }
 
-        public void TransformBy(Matrix3d m)
-        {
-            Extents3d r = FromPoints(Corners(m_min, m_max, m));
-            m_min = r.m_min;
-            m_max = r.m_max;
-        }
-
         internal static IEnumerable<Point3d> Corners(Point3d a, Point3d b, Matrix3d m)
         {
             for (int i = 0; i < 8; i++)
@@ -168,11 +161,6 @@ namespace EvnoTec.ZaldeLix.Geometry
         private Vector2d m_ref;
         private bool m_clockwise;
 
-        public CircularArc2d(Point2d center, double radius)
-            : this(center, radius, 0, 2 * Math.PI, Vector2d.XAxis, false)
-        {
-        }
-
         public CircularArc2d(Point2d center, double radius, double startAngle, double endAngle, Vector2d referenceVector, bool isClockWise)
         {
             m_center = center;
@@ -183,53 +171,8 @@ namespace EvnoTec.ZaldeLix.Geometry
             m_clockwise = isClockWise;
         }
 
-        // The arc through three points.
-        public CircularArc2d(Point2d startPoint, Point2d point, Point2d endPoint)
-        {
-            double ax = startPoint.X, ay = startPoint.Y, bx = point.X, by = point.Y, cx = endPoint.X, cy = endPoint.Y;
-            double d = 2 * (ax * (by - cy) + bx * (cy - ay) + cx * (ay - by));
-            if (Math.Abs(d) < 1e-300)
-                throw new Runtime.Exception(Runtime.ErrorStatus.DegenerateGeometry);
-            double ux = ((ax * ax + ay * ay) * (by - cy) + (bx * bx + by * by) * (cy - ay) + (cx * cx + cy * cy) * (ay - by)) / d;
-            double uy = ((ax * ax + ay * ay) * (cx - bx) + (bx * bx + by * by) * (ax - cx) + (cx * cx + cy * cy) * (bx - ax)) / d;
-            m_center = new Point2d(ux, uy);
-            m_radius = m_center.GetDistanceTo(startPoint);
-            m_ref = Vector2d.XAxis;
-            m_clockwise = d < 0;
-            double a0 = Norm(m_center.GetVectorTo(startPoint).Angle);
-            double a1 = Norm(m_center.GetVectorTo(endPoint).Angle);
-            double sweep = m_clockwise ? Norm(a0 - a1) : Norm(a1 - a0);
-            if (m_clockwise)
-            {
-                m_start = Norm(2 * Math.PI - a0);
-            }
-            else
-            {
-                m_start = a0;
-            }
-            m_end = m_start + sweep;
-        }
-
-        private static double Norm(double a)
-        {
-            a %= 2 * Math.PI;
-            return a < 0 ? a + 2 * Math.PI : a;
-        }
-
-        public Point2d Center { get { return m_center; } }
         public double Radius { get { return m_radius; } }
         public double StartAngle { get { return m_start; } }
         public double EndAngle { get { return m_end; } }
-
-        // Point at an angle measured like StartAngle/EndAngle.
-        public Point2d EvaluatePoint(double angle)
-        {
-            double a = m_ref.Angle + (m_clockwise ? -angle : angle);
-            return new Point2d(m_center.X + m_radius * Math.Cos(a), m_center.Y + m_radius * Math.Sin(a));
-        }
-
-        public Point2d StartPoint { get { return EvaluatePoint(m_start); } }
-        public Point2d EndPoint { get { return EvaluatePoint(m_end); } }
-        public double Length { get { return (m_end - m_start) * m_radius; } }
     }
 }

@@ -226,8 +226,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             m_normal = normal.GetNormal();
         }
 
-        public Vector3d Normal { get { return m_normal; } }
-
         // Origin and axes of the plane (X by the arbitrary-axis rule for its normal).
         public CoordinateSystem3d GetCoordinateSystem()
         {

@@ -16,8 +16,6 @@ namespace EvnoTec.ZaldeLix.Geometry
         public double X { get { return m_x; } }
         public double Y { get { return m_y; } }
 
-        public static Point2d Origin { get { return new Point2d(0, 0); } }
-
         public Vector2d GetVectorTo(Point2d point)
         {
             return new Vector2d(point.m_x - m_x, point.m_y - m_y);
@@ -28,8 +26,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             return GetVectorTo(point).Length;
         }
 
-        public Point2d Add(Vector2d v) { return this + v; }
-
         public bool IsEqualTo(Point2d other) { return IsEqualTo(other, Tolerance.Global); }
 
         public bool IsEqualTo(Point2d other, Tolerance tol)
@@ -37,11 +33,8 @@ namespace EvnoTec.ZaldeLix.Geometry
             return GetDistanceTo(other) <= tol.EqualPoint;
         }
 
-        public double[] ToArray() { return new[] { m_x, m_y }; }
-
         public static Point2d operator +(Point2d p, Vector2d v) { return new Point2d(p.m_x + v.X, p.m_y + v.Y); }
         public static Point2d operator -(Point2d p, Vector2d v) { return new Point2d(p.m_x - v.X, p.m_y - v.Y); }
-        public static Vector2d operator -(Point2d a, Point2d b) { return new Vector2d(a.m_x - b.m_x, a.m_y - b.m_y); }
         public static bool operator ==(Point2d a, Point2d b) { return a.IsEqualTo(b); }
         public static bool operator !=(Point2d a, Point2d b) { return !a.IsEqualTo(b); }
 
@@ -69,7 +62,6 @@ namespace EvnoTec.ZaldeLix.Geometry
         public double Length { get { return Math.Sqrt(m_x * m_x + m_y * m_y); } }
 
         public static Vector2d XAxis { get { return new Vector2d(1, 0); } }
-        public static Vector2d YAxis { get { return new Vector2d(0, 1); } }
 
         // Angle from the X axis, 0..2pi.
         public double Angle
@@ -101,11 +93,8 @@ namespace EvnoTec.ZaldeLix.Geometry
 
         public bool IsEqualTo(Vector2d v) { return (this - v).Length <= Tolerance.Global.EqualVector; }
 
-        public static Vector2d operator +(Vector2d a, Vector2d b) { return new Vector2d(a.m_x + b.m_x, a.m_y + b.m_y); }
         public static Vector2d operator -(Vector2d a, Vector2d b) { return new Vector2d(a.m_x - b.m_x, a.m_y - b.m_y); }
-        public static Vector2d operator -(Vector2d a) { return new Vector2d(-a.m_x, -a.m_y); }
         public static Vector2d operator *(Vector2d a, double s) { return new Vector2d(a.m_x * s, a.m_y * s); }
-        public static Vector2d operator *(double s, Vector2d a) { return new Vector2d(a.m_x * s, a.m_y * s); }
         public static Vector2d operator /(Vector2d a, double s) { return new Vector2d(a.m_x / s, a.m_y / s); }
         public static bool operator ==(Vector2d a, Vector2d b) { return a.IsEqualTo(b); }
         public static bool operator !=(Vector2d a, Vector2d b) { return !a.IsEqualTo(b); }
@@ -130,11 +119,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             m_z = z;
         }
 
-        public Point3d(double[] xyz)
-            : this(xyz[0], xyz[1], xyz.Length > 2 ? xyz[2] : 0)
-        {
-        }
-
         public double X { get { return m_x; } }
         public double Y { get { return m_y; } }
         public double Z { get { return m_z; } }
@@ -156,8 +140,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             return GetVectorTo(p).Length;
         }
 
-        public Point3d Add(Vector3d v) { return this + v; }
-
         public Vector3d GetAsVector() { return new Vector3d(m_x, m_y, m_z); }
 
         // The point's coordinates in the plane's own coordinate system.
@@ -175,12 +157,8 @@ namespace EvnoTec.ZaldeLix.Geometry
             return DistanceTo(p) <= tol.EqualPoint;
         }
 
-        public double[] ToArray() { return new[] { m_x, m_y, m_z }; }
-
         public static Point3d operator +(Point3d p, Vector3d v) { return new Point3d(p.m_x + v.X, p.m_y + v.Y, p.m_z + v.Z); }
-        public static Point3d operator -(Point3d p, Vector3d v) { return new Point3d(p.m_x - v.X, p.m_y - v.Y, p.m_z - v.Z); }
         public static Vector3d operator -(Point3d a, Point3d b) { return new Vector3d(a.m_x - b.m_x, a.m_y - b.m_y, a.m_z - b.m_z); }
-        public static Point3d operator *(Matrix3d m, Point3d p) { return m.Apply(p); }
         public static bool operator ==(Point3d a, Point3d b) { return a.IsEqualTo(b); }
         public static bool operator !=(Point3d a, Point3d b) { return !a.IsEqualTo(b); }
 
@@ -226,23 +204,6 @@ namespace EvnoTec.ZaldeLix.Geometry
             return len == 0 ? this : new Vector3d(m_x / len, m_y / len, m_z / len);
         }
 
-        public double GetAngleTo(Vector3d v)
-        {
-            double len = Length * v.Length;
-            if (len == 0)
-                return 0;
-            return Math.Acos(Math.Max(-1, Math.Min(1, DotProduct(v) / len)));
-        }
-
-        // Signed angle about the reference axis, 0..2pi.
-        public double GetAngleTo(Vector3d v, Vector3d reference)
-        {
-            double a = GetAngleTo(v);
-            if (CrossProduct(v).DotProduct(reference) < 0)
-                a = 2 * Math.PI - a;
-            return a;
-        }
-
         public Vector3d TransformBy(Matrix3d m)
         {
             return m.Apply(this);
@@ -256,17 +217,11 @@ namespace EvnoTec.ZaldeLix.Geometry
             return x.GetNormal();
         }
 
-        public Vector2d Convert2d() { return new Vector2d(m_x, m_y); }
-
         public bool IsEqualTo(Vector3d v) { return (this - v).Length <= Tolerance.Global.EqualPoint; }
 
-        public double[] ToArray() { return new[] { m_x, m_y, m_z }; }
-
-        public static Vector3d operator +(Vector3d a, Vector3d b) { return new Vector3d(a.m_x + b.m_x, a.m_y + b.m_y, a.m_z + b.m_z); }
         public static Vector3d operator -(Vector3d a, Vector3d b) { return new Vector3d(a.m_x - b.m_x, a.m_y - b.m_y, a.m_z - b.m_z); }
         public static Vector3d operator -(Vector3d a) { return new Vector3d(-a.m_x, -a.m_y, -a.m_z); }
         public static Vector3d operator *(Vector3d a, double s) { return new Vector3d(a.m_x * s, a.m_y * s, a.m_z * s); }
-        public static Vector3d operator *(double s, Vector3d a) { return new Vector3d(a.m_x * s, a.m_y * s, a.m_z * s); }
         public static Vector3d operator /(Vector3d a, double s) { return new Vector3d(a.m_x / s, a.m_y / s, a.m_z / s); }
         public static bool operator ==(Vector3d a, Vector3d b) { return a.IsEqualTo(b); }
         public static bool operator !=(Vector3d a, Vector3d b) { return !a.IsEqualTo(b); }
