@@ -11,7 +11,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private ObjectId m_btrId;
         private double m_rotation;
         private Scale3d m_scale = new Scale3d(1);
-        private Vector3d m_normal = Vector3d.ZAxis;
 
         public BlockReference(Point3d position, ObjectId blockTableRecord)
         {
@@ -25,12 +24,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_position = value; }
         }
 
-        public ObjectId BlockTableRecord
-        {
-            get { return m_btrId; }
-            set { m_btrId = value; }
-        }
-
         public double Rotation
         {
             get { return m_rotation; }
@@ -41,21 +34,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_scale; }
             set { m_scale = value; }
-        }
-
-        public Vector3d Normal
-        {
-            get { return m_normal; }
-            set { m_normal = value; }
-        }
-
-        public string Name
-        {
-            get
-            {
-                BlockTableRecord btr = Block();
-                return btr == null ? "" : btr.Name;
-            }
         }
 
         internal BlockTableRecord Block()
@@ -138,22 +116,10 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private ObjectId m_style;
         private bool m_mirrorX, m_mirrorY;
 
-        public Point3d Position
-        {
-            get { return m_position; }
-            set { m_position = value; }
-        }
-
         public double Height
         {
             get { return m_height; }
             set { m_height = value; }
-        }
-
-        public double Rotation
-        {
-            get { return m_rotation; }
-            set { m_rotation = value; }
         }
 
         public double WidthFactor
@@ -169,12 +135,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         }
 
         public ObjectId TextStyle
-        {
-            get { return m_style; }
-            set { m_style = value; }
-        }
-
-        public ObjectId TextStyleId
         {
             get { return m_style; }
             set { m_style = value; }
@@ -215,39 +175,13 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private double m_textHeight = 2.5, m_width, m_rotation;
         private ObjectId m_style;
 
-        public Point3d Location
-        {
-            get { return m_location; }
-            set { m_location = value; }
-        }
-
-        public string Text { get { return m_contents; } }
-
         public double TextHeight
         {
             get { return m_textHeight; }
             set { m_textHeight = value; }
         }
 
-        public double Width
-        {
-            get { return m_width; }
-            set { m_width = value; }
-        }
-
-        public double Rotation
-        {
-            get { return m_rotation; }
-            set { m_rotation = value; }
-        }
-
         public ObjectId TextStyle
-        {
-            get { return m_style; }
-            set { m_style = value; }
-        }
-
-        public ObjectId TextStyleId
         {
             get { return m_style; }
             set { m_style = value; }

@@ -56,11 +56,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             return m_entries[i].Value;
         }
 
-        public ObjectId this[string key]
-        {
-            get { return GetAt(key); }
-        }
-
         // Adds the object under the key (replacing what the key held); a new object becomes resident.
         public ObjectId SetAt(string key, DBObject value)
         {
@@ -79,21 +74,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 at++;
             m_entries.Insert(at, new DBDictionaryEntry(key, id));
             return id;
-        }
-
-        public ObjectId Remove(string key)
-        {
-            int i = IndexOf(key);
-            if (i < 0)
-                throw new Runtime.Exception(Runtime.ErrorStatus.KeyNotFound, key);
-            ObjectId id = m_entries[i].Value;
-            m_entries.RemoveAt(i);
-            return id;
-        }
-
-        public void Remove(ObjectId id)
-        {
-            m_entries.RemoveAll(e => e.Value == id);
         }
 
         public string NameAt(ObjectId id)
@@ -125,14 +105,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private string m_plotConfigurationName = "None";
         private string m_plotSettingsName = "";
-        private bool m_modelType;
 
         public PlotSettings() { }
-
-        public PlotSettings(bool modelType)
-        {
-            m_modelType = modelType;
-        }
 
         public string PlotConfigurationName
         {

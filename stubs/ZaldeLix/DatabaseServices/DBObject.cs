@@ -23,8 +23,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         // True while the object is open for write (what was changed is reported on commit/close).
         public bool IsModified { get { return m_openedForWrite; } }
 
-        public Handle Handle { get { return m_id.Handle; } }
-
         public Runtime.RXClass GetRXClass()
         {
             return Runtime.RXClass.GetClass(GetType());
@@ -66,11 +64,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
                 Database.OnObjectModified(this);
                 m_openedForWrite = false;
             }
-        }
-
-        public void Cancel()
-        {
-            m_openedForWrite = false;
         }
 
         public virtual void Dispose()

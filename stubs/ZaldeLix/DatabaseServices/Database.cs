@@ -15,17 +15,12 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
     public enum DwgVersion
     {
-        AC1009 = 16,
         AC1015 = 23,
-        AC1018 = 25,
         AC1021 = 27,
         AC1024 = 29,
         AC1027 = 31,
-        AC1032 = 33,
         AC1800 = 27,
         Current = 31,
-        MC0To0 = 31,
-        Newest = 33,
     }
 
     public partial class Database : IDisposable

@@ -14,9 +14,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     public enum FileOpenMode
     {
         OpenForReadAndReadShare = 1,
-        OpenForReadAndWriteNoShare = 2,
-        OpenForReadAndAllShare = 3,
-        OpenTryForReadShare = 4,
     }
 
     public partial class Database

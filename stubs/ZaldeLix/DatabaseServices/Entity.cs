@@ -50,15 +50,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_visible = value; }
         }
 
-        public string BlockName
-        {
-            get
-            {
-                BlockTableRecord btr = OwnerId.IsValid ? OwnerId.Database.Find(OwnerId.Value) as BlockTableRecord : null;
-                return btr == null ? "" : btr.Name;
-            }
-        }
-
         public void SetDatabaseDefaults()
         {
             SetDatabaseDefaults(HostApplicationServices.WorkingDatabase);
@@ -159,16 +150,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         // Parameter of the nearest point of the curve.
         internal abstract double ClosestParameter(Point3d point);
 
-        public bool Closed
-        {
-            get { return IsClosedCurve(); }
-        }
-
-        internal virtual bool IsClosedCurve()
-        {
-            return StartPoint.IsEqualTo(EndPoint);
-        }
-
         public Point3d StartPoint { get { return GetPointAtParameter(StartParam); } }
         public Point3d EndPoint { get { return GetPointAtParameter(EndParam); } }
 
@@ -234,11 +215,9 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         }
 
         public double Length { get { return m_start.DistanceTo(m_end); } }
-        public double Angle { get { return NormAngle(Math.Atan2(m_end.Y - m_start.Y, m_end.X - m_start.X)); } }
 
         public override double StartParam { get { return 0; } }
         public override double EndParam { get { return Length; } }
-        internal override bool IsClosedCurve() { return false; }
 
         public override Point3d GetPointAtParameter(double value)
         {
@@ -279,16 +258,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private Point3d m_center;
         private double m_radius;
-        private Vector3d m_normal = Vector3d.ZAxis;
-
-        public Circle() { }
-
-        public Circle(Point3d center, Vector3d normal, double radius)
-        {
-            m_center = center;
-            m_normal = normal;
-            m_radius = radius;
-        }
 
         public Point3d Center
         {
@@ -302,15 +271,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_radius = value; }
         }
 
-        public Vector3d Normal
-        {
-            get { return m_normal; }
-            set { m_normal = value; }
-        }
-
         public override double StartParam { get { return 0; } }
         public override double EndParam { get { return 2 * Math.PI; } }
-        internal override bool IsClosedCurve() { return true; }
         public override double Area { get { return Math.PI * m_radius * m_radius; } }
 
         public override Point3d GetPointAtParameter(double value)
@@ -344,9 +306,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private Point3d m_center;
         private double m_radius, m_startAngle, m_endAngle;
-        private Vector3d m_normal = Vector3d.ZAxis;
-
-        public Arc() { }
 
         public Arc(Point3d center, double radius, double startAngle, double endAngle)
         {
@@ -354,12 +313,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             m_radius = radius;
             StartAngle = startAngle;
             EndAngle = endAngle;
-        }
-
-        public Arc(Point3d center, Vector3d normal, double radius, double startAngle, double endAngle)
-            : this(center, radius, startAngle, endAngle)
-        {
-            m_normal = normal;
         }
 
         public Point3d Center
@@ -372,12 +325,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_radius; }
             set { m_radius = value; }
-        }
-
-        public Vector3d Normal
-        {
-            get { return m_normal; }
-            set { m_normal = value; }
         }
 
         public double StartAngle
@@ -401,11 +348,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             }
         }
 
-        public double Length { get { return TotalAngle * m_radius; } }
-
         public override double StartParam { get { return m_startAngle; } }
         public override double EndParam { get { return m_startAngle + TotalAngle; } }
-        internal override bool IsClosedCurve() { return false; }
 
         public override Point3d GetPointAtParameter(double value)
         {

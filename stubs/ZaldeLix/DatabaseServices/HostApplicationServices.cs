@@ -8,13 +8,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         Default = 0,
         FontFile = 1,
         CompiledShapeFile = 2,
-        TrueTypeFontFile = 3,
         EmbeddedImageFile = 4,
         XRefDrawing = 5,
-        PatternFile = 6,
-        ArxApplication = 7,
-        FontMapFile = 8,
-        UnderlayFile = 9,
     }
 
     public partial class HostApplicationServices

@@ -26,8 +26,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             set { m_activeFileName = value ?? ""; }
         }
 
-        public bool IsLoaded { get { return m_loaded; } }
-
         // Pixel size of the image.
         public Vector2d Size { get { return m_size; } }
 
@@ -77,7 +75,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
     public enum ClipBoundaryType
     {
-        Invalid = 0,
         Rectangle = 1,
         Poly = 2,
     }
@@ -149,8 +146,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             vertices.CopyTo(m_clip, 0);
         }
 
-        public ClipBoundaryType ClipBoundaryType { get { return m_clipType; } }
-
         public bool IsClipped
         {
             get { return m_clipped; }
@@ -179,33 +174,13 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private string m_description = "";
         private bool m_selectable = true, m_anonymous;
 
-        public Group() { }
-
         public Group(string grpDesc, bool selectable)
         {
             m_description = grpDesc ?? "";
             m_selectable = selectable;
         }
 
-        public string Description
-        {
-            get { return m_description; }
-            set { m_description = value ?? ""; }
-        }
-
-        public bool IsAnonymous { get { return m_anonymous; } }
-
         public void SetAnonymous() { m_anonymous = true; }
-
-        // Its key in the group dictionary.
-        public string Name
-        {
-            get
-            {
-                DBDictionary dict = OwnerId.IsValid ? OwnerId.Database.Find(OwnerId.Value) as DBDictionary : null;
-                return dict == null ? "" : dict.NameAt(ObjectId);
-            }
-        }
 
         public void Append(ObjectId id)
         {
@@ -219,11 +194,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             foreach (ObjectId id in ids)
                 Append(id);
-        }
-
-        public bool Has(Entity entity)
-        {
-            return entity != null && m_entities.Contains(entity.ObjectId);
         }
 
         public ObjectId[] GetAllEntityIds()
@@ -296,9 +266,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices.Filters
                     pts.Add(p);
             return pts;
         }
-
-        public Vector3d Normal { get { return m_normal; } }
-        public bool Enabled { get { return m_enabled; } }
     }
 
     public partial class Filter : DBObject { }

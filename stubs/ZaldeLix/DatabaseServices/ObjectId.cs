@@ -9,7 +9,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         ForRead = 0,
         ForWrite = 1,
-        ForNotify = 2,
     }
 
     // Names an object of a database by its handle; the default value is the null id.
@@ -41,8 +40,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         public Database Database { get { return m_db; } }
 
-        public Handle Handle { get { return new Handle(m_handle); } }
-
         internal long Value { get { return m_handle; } }
 
         // Opens the object outside a transaction; the caller closes it with DBObject.Close.
@@ -57,12 +54,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             if (mode == OpenMode.ForWrite)
                 obj.m_openedForWrite = true;
             return obj;
-        }
-
-        public DBObject GetObject(OpenMode mode)
-        {
-            Transaction tr = IsNull ? null : m_db.TransactionManager.TopTransaction;
-            return tr != null ? tr.GetObject(this, mode) : Open(mode);
         }
 
         public int CompareTo(ObjectId other)
@@ -93,13 +84,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private readonly long m_value;
 
-        public Handle(long value)
-        {
-            m_value = value;
-        }
-
-        public long Value { get { return m_value; } }
-
         public override string ToString() { return m_value.ToString("X"); }
     }
 
@@ -108,11 +92,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private readonly List<ObjectId> m_ids = new List<ObjectId>();
 
         public ObjectIdCollection() { }
-
-        public ObjectIdCollection(ObjectId[] ids)
-        {
-            m_ids.AddRange(ids);
-        }
 
         public ObjectId this[int index]
         {

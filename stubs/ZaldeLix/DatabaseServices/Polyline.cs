@@ -28,7 +28,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         internal List<Vertex> m_vertices = new List<Vertex>();
         private bool m_closed;
         private double m_elevation, m_constantWidth;
-        private Vector3d m_normal = Vector3d.ZAxis;
 
         public Polyline() { }
 
@@ -43,16 +42,10 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
         public int NumberOfVertices { get { return m_vertices.Count; } }
 
-        public new bool Closed
+        public bool Closed
         {
             get { return m_closed; }
             set { m_closed = value; }
-        }
-
-        public Vector3d Normal
-        {
-            get { return m_normal; }
-            set { m_normal = value; }
         }
 
         public bool IsOnlyLines
@@ -161,24 +154,8 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             return Math.Abs(sweep) * r;
         }
 
-        public double Length
-        {
-            get
-            {
-                double s = 0;
-                for (int i = 0; i < SegmentCount; i++)
-                    s += SegmentLength(i);
-                return s;
-            }
-        }
-
         public override double StartParam { get { return 0; } }
         public override double EndParam { get { return Math.Max(0, SegmentCount); } }
-
-        internal override bool IsClosedCurve()
-        {
-            return m_closed;
-        }
 
         public override Point3d GetPointAtParameter(double value)
         {

@@ -7,17 +7,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 {
     public enum DxfCode
     {
-        Text = 1,
         ExtendedDataRegAppName = 1001,
-        ExtendedDataControlString = 1002,
-        ExtendedDataAsciiString = 1000,
-        ExtendedDataLayerName = 1003,
-        ExtendedDataXCoordinate = 1010,
-        ExtendedDataReal = 1040,
-        ExtendedDataDist = 1041,
-        ExtendedDataScale = 1042,
-        ExtendedDataInteger16 = 1070,
-        ExtendedDataInteger32 = 1071,
     }
 
     [Serializable]
@@ -25,11 +15,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private readonly short m_code;
         private readonly object m_value;
-
-        public TypedValue(int typeCode)
-            : this(typeCode, null)
-        {
-        }
 
         public TypedValue(int typeCode, object value)
         {
@@ -50,15 +35,10 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
     {
         private readonly List<TypedValue> m_values = new List<TypedValue>();
 
-        public ResultBuffer() { }
-
         public ResultBuffer(params TypedValue[] values)
         {
             m_values.AddRange(values);
         }
-
-        public void Add(TypedValue value) { m_values.Add(value); }
-        public void Add(object value) { m_values.Add((TypedValue)value); }
 
         public TypedValue[] AsArray() { return m_values.ToArray(); }
 

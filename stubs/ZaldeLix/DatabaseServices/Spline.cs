@@ -12,22 +12,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private double[] m_knots = new double[0];
         private double[] m_weights = new double[0];
 
-        public Spline() { }
-
-        public Spline(int degree, bool rational, bool closed, bool periodic, Point3dCollection controlPoints,
-            DoubleCollection knots, DoubleCollection weights, double controlPointTolerance, double knotTolerance)
-        {
-            if (controlPoints.Count + degree + 1 != knots.Count)
-                throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput, "Knot count must be control points + degree + 1");
-            m_degree = degree;
-            m_points = new Point3d[controlPoints.Count];
-            controlPoints.CopyTo(m_points, 0);
-            m_knots = knots.ToArray();
-            m_weights = new double[m_points.Length];
-            for (int i = 0; i < m_weights.Length; i++)
-                m_weights[i] = rational && weights != null && i < weights.Count ? weights[i] : 1.0;
-        }
-
         public override double StartParam { get { return m_knots.Length == 0 ? 0 : m_knots[m_degree]; } }
         public override double EndParam { get { return m_knots.Length == 0 ? 0 : m_knots[m_knots.Length - m_degree - 1]; } }
 
@@ -158,10 +142,5 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
 namespace EvnoTec.ZaldeLix.Geometry
 {
-    public partial class DoubleCollection : List<double>
-    {
-        public DoubleCollection() { }
-
-        public DoubleCollection(double[] values) : base(values) { }
-    }
+    public partial class DoubleCollection : List<double> { }
 }

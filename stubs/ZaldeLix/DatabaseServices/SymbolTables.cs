@@ -26,11 +26,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             return !Lookup(name).IsNull;
         }
 
-        public bool Has(ObjectId id)
-        {
-            return m_records.Contains(id) && !id.IsErased;
-        }
-
         public ObjectId this[string name]
         {
             get
@@ -182,7 +177,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         private bool m_off, m_frozen, m_locked;
         private LineWeight m_lineWeight = LineWeight.ByLineWeightDefault;
         private ObjectId m_linetypeId;
-        private string m_description = "";
 
         public Color Color
         {
@@ -218,12 +212,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             get { return m_linetypeId; }
             set { m_linetypeId = value; }
-        }
-
-        public string Description
-        {
-            get { return m_description; }
-            set { m_description = value ?? ""; }
         }
     }
 
@@ -338,29 +326,7 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
 
     public partial class RegAppTableRecord : SymbolTableRecord { }
 
-    public partial class UcsTableRecord : SymbolTableRecord
-    {
-        private Point3d m_origin;
-        private Vector3d m_x = Vector3d.XAxis, m_y = Vector3d.YAxis;
-
-        public Point3d Origin
-        {
-            get { return m_origin; }
-            set { m_origin = value; }
-        }
-
-        public Vector3d XAxis
-        {
-            get { return m_x; }
-            set { m_x = value; }
-        }
-
-        public Vector3d YAxis
-        {
-            get { return m_y; }
-            set { m_y = value; }
-        }
-    }
+    public partial class UcsTableRecord : SymbolTableRecord { }
 
     public enum OrthographicView
     {
@@ -447,17 +413,6 @@ namespace EvnoTec.ZaldeLix.GraphicsInterface
     public partial struct FontDescriptor
     {
         private readonly string m_typeFace;
-        private readonly bool m_bold, m_italic;
-        private readonly int m_charset, m_pitchAndFamily;
-
-        public FontDescriptor(string typeFace, bool bold, bool italic, int characterSet, int pitchAndFamily)
-        {
-            m_typeFace = typeFace;
-            m_bold = bold;
-            m_italic = italic;
-            m_charset = characterSet;
-            m_pitchAndFamily = pitchAndFamily;
-        }
 
         public string TypeFace { get { return m_typeFace ?? ""; } }
     }

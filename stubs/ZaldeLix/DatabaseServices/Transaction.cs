@@ -18,8 +18,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             m_manager = manager;
         }
 
-        public TransactionManager TransactionManager { get { return m_manager; } }
-
         public DBObject GetObject(ObjectId id, OpenMode mode)
         {
             return GetObject(id, mode, false, false);
@@ -131,8 +129,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             m_db = db;
         }
 
-        public Database Database { get { return m_db; } }
-
         public Transaction TopTransaction
         {
             get { return m_stack.Count == 0 ? null : m_stack[m_stack.Count - 1]; }
@@ -143,27 +139,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
             Transaction tr = new Transaction(this);
             m_stack.Add(tr);
             return tr;
-        }
-
-        public DBObject GetObject(ObjectId id, OpenMode mode)
-        {
-            return GetObject(id, mode, false);
-        }
-
-        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased)
-        {
-            Transaction tr = TopTransaction;
-            if (tr == null)
-                throw new Runtime.Exception(Runtime.ErrorStatus.NotApplicable, "No transaction is active");
-            return tr.GetObject(id, mode, openErased);
-        }
-
-        public void AddNewlyCreatedDBObject(DBObject obj, bool add)
-        {
-            Transaction tr = TopTransaction;
-            if (tr == null)
-                throw new Runtime.Exception(Runtime.ErrorStatus.NotApplicable, "No transaction is active");
-            tr.AddNewlyCreatedDBObject(obj, add);
         }
 
         internal Transaction Pop(Transaction tr)

@@ -126,8 +126,6 @@ namespace EvnoTec.ZaldeLix.DatabaseServices
         {
             return m_nodes[index];
         }
-
-        public XrefGraphNode HostDrawing { get { return m_nodes[0]; } }
     }
 
     public partial class XrefGraphNode
