@@ -8,12 +8,7 @@ namespace EvnoTec.ZaldeLix.GraphicsSystem
     public enum RenderMode
     {
         Optimized2D = 1,
-        Wireframe = 2,
-        HiddenLine = 3,
         FlatShaded = 4,
-        GouraudShaded = 5,
-        FlatShadedWithWireframe = 6,
-        GouraudShadedWithWireframe = 7,
     }
 
     public partial class View

@@ -34,8 +34,6 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             { "ZWAPPPLUSHIDE", (short)0 }, { "ZWRIBBONTABHIDE", (short)0 }, { "FILEDIA", (short)1 }, { "CMDECHO", (short)1 },
         };
 
-        private Application() { }
-
         public static event SystemVariableChangedEventHandler SystemVariableChanged;
         public static event EventHandler Idle;
 

@@ -7,17 +7,6 @@ using EvnoTec.ZaldeLix.EditorInput;
 
 namespace EvnoTec.ZaldeLix.ApplicationServices
 {
-    public enum DocumentLockMode
-    {
-        NotLocked = 0,
-        AutoWrite = 1,
-        NotLockedWrite = 2,
-        Write = 4,
-        ProtectedAutoWrite = 20,
-        Read = 32,
-        ExclusiveWrite = 64,
-    }
-
     public partial class CommandEventArgs : EventArgs
     {
         private readonly string m_name;
@@ -32,15 +21,7 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
 
     public delegate void CommandEventHandler(object sender, CommandEventArgs e);
 
-    public partial class LispWillStartEventArgs : EventArgs
-    {
-        private readonly string m_expression;
-
-        public LispWillStartEventArgs(string firstLine)
-        {
-            m_expression = firstLine;
-        }
-    }
+    public partial class LispWillStartEventArgs : EventArgs { }
 
     public delegate void LispWillStartEventHandler(object sender, LispWillStartEventArgs e);
 
@@ -104,19 +85,12 @@ namespace EvnoTec.ZaldeLix.ApplicationServices
             internal set { m_name = value; }
         }
 
-        public bool IsLocked { get { return m_locks > 0; } }
-
         public Database TryGetDatabase()
         {
             return m_db;
         }
 
         public DocumentLock LockDocument()
-        {
-            return new DocumentLock(this);
-        }
-
-        public DocumentLock LockDocument(DocumentLockMode lockMode, string globalCommandName, string localCommandName, bool promptIfFails)
         {
             return new DocumentLock(this);
         }

@@ -55,12 +55,6 @@ namespace EvnoTec.ZaldeLix.Windows
         [Flags]
         public enum OpenFileDialogFlags
         {
-            DefaultIsFolder = 1,
-            ForceDefaultFolder = 2,
-            DoNotTransferRemoteFiles = 4,
-            NoUrls = 8,
-            NoFtpSites = 16,
-            SearchPath = 32,
             AllowMultiple = 4096,
         }
 
@@ -95,11 +89,6 @@ namespace EvnoTec.ZaldeLix.Windows
         public string[] GetFilenames()
         {
             return (string[])m_files.Clone();
-        }
-
-        public string Filename
-        {
-            get { return m_files.Length == 0 ? "" : m_files[0]; }
         }
     }
 }

@@ -9,10 +9,7 @@ namespace EvnoTec.ZaldeLix.Colors
         ByBlock = 193,
         ByColor = 194,
         ByAci = 195,
-        ByPen = 196,
         Foreground = 197,
-        LayerOff = 198,
-        LayerFrozen = 199,
         None = 200,
     }
 
@@ -54,8 +51,6 @@ namespace EvnoTec.ZaldeLix.Colors
         {
             return new Color(ColorMethod.ByColor, -1, red, green, blue);
         }
-
-        public ColorMethod ColorMethod { get { return m_method; } }
 
         // ACI number; for a true colour the nearest index.
         public short ColorIndex

@@ -5,27 +5,19 @@ namespace EvnoTec.ZaldeLix.Runtime
 {
     public enum ErrorStatus
     {
-        OK = 0,
-        NotImplementedYet = 1,
         NotApplicable = 2,
         InvalidInput = 3,
         KeyNotFound = 6,
-        DuplicateKey = 7,
         InvalidIndex = 8,
         NullObjectId = 22,
         NullObjectPointer = 23,
-        NotOpenForWrite = 51,
         WasErased = 85,
         DuplicateRecordName = 94,
         FileNotFound = 111,
         FilerError = 116,
         InvalidExtents = 140,
-        NoDocument = 176,
         DegenerateGeometry = 183,
         OnLockedLayer = 200,
-        InvalidDwgVersion = 210,
-        UserBreak = 300,
-        WrongDatabase = 312,
     }
 
     public partial class Exception : System.Exception
@@ -85,14 +77,6 @@ namespace EvnoTec.ZaldeLix.Runtime
         public override string ToString()
         {
             return Name;
-        }
-    }
-
-    public partial class RXObject
-    {
-        public static RXClass GetClass(Type type)
-        {
-            return RXClass.GetClass(type);
         }
     }
 }
