@@ -19,8 +19,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
             m_doc = doc;
         }
 
-        public Document Document { get { return m_doc; } }
-
         // The current UCS (user coordinates to world), kept in UCSORG/UCSXDIR/UCSYDIR of the drawing.
         public Matrix3d CurrentUserCoordinateSystem
         {
@@ -73,11 +71,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
         {
             Console.Out.Write(message);
             Console.Out.Flush();
-        }
-
-        public void WriteMessage(string format, params object[] args)
-        {
-            WriteMessage(string.Format(format, args));
         }
 
         // ---- implied selection ----
@@ -166,11 +159,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
             return true;
         }
 
-        public PromptDoubleResult GetDouble(string message)
-        {
-            return GetDouble(new PromptDoubleOptions(message));
-        }
-
         public PromptDoubleResult GetDouble(PromptDoubleOptions options)
         {
             return GetNumber(options, options.DefaultValue, 1.0);
@@ -224,14 +212,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
                 }
                 return new PromptDoubleResult(PromptStatus.OK, "", d * factor);
             }
-        }
-
-        public PromptResult GetKeywords(string message, params string[] globalKeywords)
-        {
-            PromptKeywordOptions options = new PromptKeywordOptions(message);
-            foreach (string k in globalKeywords)
-                options.Keywords.Add(k);
-            return GetKeywords(options);
         }
 
         // Answers with the global name of the keyword typed; an empty line takes the default.

@@ -17,21 +17,7 @@ namespace EvnoTec.ZaldeLix.EditorInput
     [Flags]
     public enum UserInputControls
     {
-        GovernedByOrthoMode = 1,
         NullResponseAccepted = 2,
-        DontEchoCancelForCtrlC = 4,
-        DontUpdateLastPoint = 8,
-        NoDwgLimitsChecking = 16,
-        NoZeroResponseAccepted = 32,
-        NoNegativeResponseAccepted = 64,
-        Accept3dCoordinates = 128,
-        AcceptMouseUpAsPoint = 256,
-        AnyBlankTerminatesInput = 512,
-        InitialBlankTerminatesInput = 1024,
-        AcceptOtherInputString = 2048,
-        GovernedByUCSDetect = 4096,
-        NoZDirectionOrtho = 8192,
-        UseBasePointElevation = 16384,
     }
 
     public abstract partial class JigPromptOptions
@@ -49,8 +35,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
 
     public partial class JigPromptPointOptions : JigPromptOptions
     {
-        public JigPromptPointOptions() { }
-
         public JigPromptPointOptions(string message) : base(message) { }
 
         public Point3d BasePoint { get; set; }
@@ -80,11 +64,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
             if (r.Status != PromptStatus.OK)
                 return r;
             return new PromptPointResult(PromptStatus.OK, "", r.Value.TransformBy(m_editor.CurrentUserCoordinateSystem));
-        }
-
-        public PromptPointResult AcquirePoint(string message)
-        {
-            return AcquirePoint(new JigPromptPointOptions(message));
         }
     }
 
@@ -154,16 +133,6 @@ namespace EvnoTec.ZaldeLix.GraphicsInterface
     public partial class WorldGeometry
     {
         public bool Polygon(Point3dCollection points)
-        {
-            return true;
-        }
-
-        public bool Polyline(Point3dCollection points, Vector3d normal, IntPtr subEntityMarker)
-        {
-            return true;
-        }
-
-        public bool Draw(Drawable value)
         {
             return true;
         }

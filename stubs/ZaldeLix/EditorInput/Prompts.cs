@@ -10,8 +10,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
     public enum PromptStatus
     {
         None = 5000,
-        Modeless = 5027,
-        Other = 5028,
         OK = 5100,
         Keyword = -5005,
         Cancel = -5002,
@@ -40,7 +38,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
     {
         private readonly List<Keyword> m_keywords = new List<Keyword>();
 
-        public void Add(string globalAndLocalName) { Add(globalAndLocalName, globalAndLocalName, globalAndLocalName); }
         public void Add(string globalName, string localName) { Add(globalName, localName, localName); }
 
         public void Add(string globalName, string localName, string displayName)
@@ -48,9 +45,7 @@ namespace EvnoTec.ZaldeLix.EditorInput
             m_keywords.Add(new Keyword(globalName, localName, displayName));
         }
 
-        public void Clear() { m_keywords.Clear(); }
         public int Count { get { return m_keywords.Count; } }
-        public Keyword this[int index] { get { return m_keywords[index]; } }
 
         // Global name of the default keyword (taken when the answer is empty).
         public string Default { get; set; }
@@ -106,23 +101,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
         public string Message { get; set; }
         public KeywordCollection Keywords { get { return m_keywords; } }
         public bool AppendKeywordsToMessage { get; set; }
-
-        public void SetMessageAndKeywords(string messageAndKeywords, string globalKeywords)
-        {
-            int i = messageAndKeywords.IndexOf('[');
-            Message = i < 0 ? messageAndKeywords : messageAndKeywords.Substring(0, i);
-            m_keywords.Clear();
-            string[] globals = globalKeywords.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-            string[] locals = globals;
-            if (i >= 0)
-            {
-                int j = messageAndKeywords.IndexOf(']', i);
-                locals = messageAndKeywords.Substring(i + 1, (j < 0 ? messageAndKeywords.Length : j) - i - 1).Split('/');
-            }
-            for (int k = 0; k < globals.Length; k++)
-                m_keywords.Add(globals[k], k < locals.Length ? locals[k] : globals[k]);
-            AppendKeywordsToMessage = true;
-        }
 
         internal virtual string FullMessage
         {
@@ -185,12 +163,6 @@ namespace EvnoTec.ZaldeLix.EditorInput
     public partial class PromptKeywordOptions : PromptOptions
     {
         public PromptKeywordOptions(string message) : base(message) { }
-
-        public PromptKeywordOptions(string messageAndKeywords, string globalKeywords)
-            : base("")
-        {
-            SetMessageAndKeywords(messageAndKeywords, globalKeywords);
-        }
 
         public bool AllowNone { get; set; }
         public bool AllowArbitraryInput { get; set; }
