@@ -51,13 +51,10 @@ namespace ZwRibbonBase
 
     public interface IClone
     {
-        INode Clone();
     }
 
     public interface IZwFile
     {
-        bool Load(string sFile);
-        bool Save(string sFile);
     }
 
     public interface IMnuFile : IZwFile
@@ -75,13 +72,10 @@ namespace ZwRibbonBase
 
     public interface ICUIMenuFile
     {
-        IMnuFile ChangeToMnuFile();
     }
 
     public interface IZip
     {
-        bool Compress(string sTartgetPath, string sCompressName);
-        bool UnCompress(string sSource, string sTartgetPath);
     }
 
     public interface ICUIWorkSpace
@@ -96,14 +90,6 @@ namespace ZwRibbonBase
     /// </summary>
     public interface ICUIMainTree
     {
-        ICUIFile MainCuiFile { get; set; }
-        List<ICUIWorkSpace> GetWS();
-        List<ICUIWorkSpace> GetWS(ICUIFile pFile);
-        List<ZwWorkSpaceConfig> GetWSConfig();
-        List<ZwWorkSpaceConfig> GetWSConfig(ICUIFile pFile);
-        ICUIWorkSpace GetCurrentWS();
-        INode GetTreeNode(ICUIWorkSpace pWS);
-        void ReLoadAllFile();
     }
 
     public delegate void DGUpdateData(object data);
@@ -113,15 +99,7 @@ namespace ZwRibbonBase
     /// </summary>
     public interface IWPFElement
     {
-        object GetParant();
-        EnumControlType GetControlType();
-        void SetControlType(EnumControlType eType);
-        ICommand GetCommand();
-        void SetCommand(ICommand cmd);
-        void SetUPDelegate(DGUpdateData funData);
         void RefreshData();
-        void SetData(object pData);
-        object GetData();
     }
 
     public interface IRibbonMenu : IWPFElement
@@ -156,19 +134,14 @@ namespace ZwRibbonBase
 
     public interface IDataProvider
     {
-        void AddTriggerSet(ITriggerSet pSet);
     }
 
     public interface ITrigger
     {
-        void Trigger();
     }
 
     public interface ITriggerEdit
     {
-        void AddElement(IWPFElement pElement);
-        void RemoveElement(IWPFElement pElement);
-        void Clear();
     }
 
     public interface IDataTrigger : ITrigger

@@ -545,11 +545,6 @@ namespace ZwRibbonBase
         public ZwRibbonTabSourceInContext()
         {
         }
-
-        public ZwRibbonTabSourceInContext(bool bNewUID)
-            : base(bNewUID)
-        {
-        }
     }
 
     /// <summary>
@@ -637,12 +632,6 @@ namespace ZwRibbonBase
 
         public ZwQuickAccessToolbar()
         {
-        }
-
-        public ZwQuickAccessToolbar(bool bNewUID)
-        {
-            if (bNewUID)
-                UID = NewUID();
         }
 
         public override string ToString()
