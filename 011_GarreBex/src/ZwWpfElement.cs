@@ -10,7 +10,6 @@ namespace GarreBex
     {
         public object m_WpfInfo;
         private ICommand m_pCommand;
-        private EnumControlType m_eType;
         private DGUpdateData m_funUpdate;
 
         public ZwWpfElement(object info)
@@ -23,22 +22,6 @@ namespace GarreBex
         /// </summary>
         public object FrameworkElementData { get; set; }
 
-        public object GetParant()
-        {
-            System.Windows.FrameworkElement element = FrameworkElementData as System.Windows.FrameworkElement;
-            return element == null ? null : element.Parent;
-        }
-
-        public EnumControlType GetControlType()
-        {
-            return m_eType;
-        }
-
-        public void SetControlType(EnumControlType eType)
-        {
-            m_eType = eType;
-        }
-
         public ICommand GetCommand()
         {
             return m_pCommand;
@@ -49,27 +32,12 @@ namespace GarreBex
             m_pCommand = cmd;
         }
 
-        public void SetUPDelegate(DGUpdateData funData)
-        {
-            m_funUpdate = funData;
-        }
-
         public void RefreshData()
         {
             if (m_funUpdate != null)
             {
                 m_funUpdate(m_WpfInfo);
             }
-        }
-
-        public void SetData(object pData)
-        {
-            m_WpfInfo = pData;
-        }
-
-        public object GetData()
-        {
-            return m_WpfInfo;
         }
     }
 }
