@@ -1,12 +1,10 @@
 using System.IO;
-using System.Threading.Tasks;
 
 namespace Ralbezo.DeviceUtility
 {
     /// <summary>Told when an access token runs out, to get a new one.</summary>
     public interface IRefreshTokenHandler
     {
-        Task OnTokenExpired();
     }
 
     /// <summary>

@@ -86,15 +86,5 @@ namespace Ralbezo.DeviceUtility
             m_curStream.Dispose();
             m_curStream = null;
         }
-
-        public IFile Create()
-        {
-            return SubCreate();
-        }
-
-        public bool Delete()
-        {
-            return SubDelete();
-        }
     }
 }
