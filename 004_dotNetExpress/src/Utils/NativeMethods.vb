@@ -13,9 +13,6 @@ Namespace Utils
         Public Shared ReadOnly HWND_TOP As IntPtr = IntPtr.Zero
         Public Const SWP_FRAMECHANGED As Integer = &H20
 
-        Private Sub New()
-        End Sub
-
         <StructLayout(LayoutKind.Sequential)>
         Private Structure NativeRect
             Public Left As Integer
