@@ -551,11 +551,6 @@ namespace ZwRibbonBase
         public ZwRibbonTabSourceInContext()
         {
         }
-
-        public ZwRibbonTabSourceInContext(bool bNewUID)
-            : base(bNewUID)
-        {
-        }
     }
 
     /// <summary>
@@ -643,12 +638,6 @@ namespace ZwRibbonBase
 
         public ZwQuickAccessToolbar()
         {
-        }
-
-        public ZwQuickAccessToolbar(bool bNewUID)
-        {
-            if (bNewUID)
-                UID = NewUID();
         }
 
         public override string ToString()
