@@ -290,7 +290,7 @@ namespace PelmeTor
                             }
                             else
                             {
-                                FileSystemNode node = Tree.FindNode(path);
+                                FileSystemNode node = Tree.FindNode(path.ToLower());
                                 if (null == node) continue;
 
                                 if (isDiretory)
@@ -418,7 +418,7 @@ namespace PelmeTor
             try
             {
                 Tree.DeleteDirectory(path);
-                m_proxy.Api.FilesOperations.DeleteAsync(base.Path + BaiduUtility.s_sPathSeperator + path);
+                m_proxy.Api.FilesOperations.DeleteAsync(base.Path + BaiduUtility.s_sPathSeperator + path).Wait();
             }
             catch (Exception e)
             {
