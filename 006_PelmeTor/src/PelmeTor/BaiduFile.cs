@@ -88,7 +88,7 @@ namespace PelmeTor
         {
             get 
             {
-                if (!DataItems.ContainsName(BaiduUtility.s_sFileCreateTime)) return DateTime.MinValue;
+                if (DataItems == null || !DataItems.ContainsName(BaiduUtility.s_sFileCreateTime)) return DateTime.MinValue;
                 return BaiduUtility.GetDateTime(DataItems.GetValue<int>(BaiduUtility.s_sFileCreateTime));
             }
         }
@@ -206,7 +206,7 @@ namespace PelmeTor
                 if (DataItems == null)
                     size = 0;
                 else if (DataItems.ContainsName("size"))
-                    size = DataItems.GetValue<int>("size");
+                    size = DataItems.GetValue<long>("size");
                 if (size == 0)
                 {
                     Log.ErrorFormat("file {0} size is 0", this.FullName);
