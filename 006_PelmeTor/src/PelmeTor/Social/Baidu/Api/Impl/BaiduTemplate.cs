@@ -286,7 +286,7 @@ namespace PelmeTor.Social.Baidu.Api.Impl
                 throw new Exception();
             }
 
-            if (from.Equals(to, StringComparison.CurrentCultureIgnoreCase))
+            if (from.Equals(to, StringComparison.Ordinal))
             {
                 return null;
             }
