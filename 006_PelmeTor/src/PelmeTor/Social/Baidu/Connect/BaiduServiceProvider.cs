@@ -9,6 +9,7 @@ namespace PelmeTor.Social.Baidu.Connect
     public class BaiduServiceProvider : AbstractOAuth2ServiceProvider<IBaidu>
     {
         private IRefreshTokenHandler _handler;
+        private string _accessToken;
         
         /// <summary>   Gets or sets the API. </summary>
         /// <value> The API. </value>
@@ -27,9 +28,10 @@ namespace PelmeTor.Social.Baidu.Connect
         /// <returns>   The API. </returns>
         public override IBaidu GetApi(string accessToken)
         {
-            if (Api == null)
+            if (Api == null || _accessToken != accessToken)
             {
                 Api = new BaiduTemplate(accessToken);
+                _accessToken = accessToken;
             }
             return Api;
         }
