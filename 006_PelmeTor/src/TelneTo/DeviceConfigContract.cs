@@ -286,8 +286,15 @@ namespace TelneTo
 
                 m_tokenTimer = new System.Threading.Timer((object o) =>
                 {
-                    AccessGrantInfo =Provider.OAuthOperations.RefreshAccessAsync(m_TokenHost.TokenSecret, s_scope, null).Result;
-                    Provider.GetApi(AccessGrantInfo.AccessToken);
+                    try
+                    {
+                        AccessGrantInfo =Provider.OAuthOperations.RefreshAccessAsync(m_TokenHost.TokenSecret, s_scope, null).Result;
+                        Provider.GetApi(AccessGrantInfo.AccessToken);
+                    }
+                    catch (Exception ex)
+                    {
+                        Log.Error(ex);
+                    }
                 }, null, delataTime, delataTime);
 
             }
@@ -333,8 +340,14 @@ namespace TelneTo
 
         public void Logoff()
         {
-            if (!m_TokenHost.HasToken || !m_TokenClient.HasToken || !IsAuthorized)
+            if (!HaveTokenHost || !HaveTokenClient || !IsAuthorized)
                 return;
+            if (null != m_tokenTimer)
+            {
+                m_tokenTimer.Dispose();
+                m_tokenTimer = null;
+            }
+            Provider = null;
             m_TokenHost = null;
             m_TokenClient = null;
         }
