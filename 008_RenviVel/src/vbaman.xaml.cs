@@ -40,7 +40,7 @@ namespace RenviVel
                 Title = RenviVel.Properties.RenviVelRes.ID_VbaMan_SaveDlg_Title,
                 ValidateNames = true,
                 CheckPathExists = true,
-                CheckFileExists = true,
+                CheckFileExists = false,
                 Filter = RenviVel.Properties.RenviVelRes.ID_VbaMan_SaveDlg_Filter
             };
 
