@@ -50,6 +50,7 @@ namespace ZwRibbonControls
 
             Stream sPic = new MemoryStream();
             bitMap.Save(sPic, ImageFormat.Bmp);
+            sPic.Position = 0;
 
             BitmapImage biSmall = new BitmapImage();
             biSmall.BeginInit();
@@ -106,6 +107,7 @@ namespace ZwRibbonControls
 
             Stream sPic = new MemoryStream();
             bitMap.Save(sPic, ImageFormat.Bmp);
+            sPic.Position = 0;
 
             BitmapImage biSmall = new BitmapImage();
             biSmall.BeginInit();
