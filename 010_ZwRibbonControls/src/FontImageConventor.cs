@@ -30,6 +30,7 @@ namespace ZwRibbonControls
             Bitmap bmpPic = Bitmap.FromHbitmap(bmpHandle);
             Stream sPic = new MemoryStream();
             bmpPic.Save(sPic, ImageFormat.Bmp);
+            sPic.Position = 0;
 
             BitmapImage bpicture = new BitmapImage();
             bpicture.BeginInit();
