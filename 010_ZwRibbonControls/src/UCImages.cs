@@ -84,14 +84,14 @@ namespace ZwRibbonControls
 			{
 				ZwRibbonControls.CUIControls.ZwFrmImageEditor editor = new ZwRibbonControls.CUIControls.ZwFrmImageEditor();
 				editor.CUIFile = mainWnd.CurrentFile;
-				BitmapSource bitmapSource = ImgCurrent.Source as BitmapSource;
-				int stride = bitmapSource.Format.BitsPerPixel * 16 / 8;
-				byte[] pixels = new byte[16 * stride];
+				BitmapSource bitmapSource = new FormatConvertedBitmap(ImgCurrent.Source as BitmapSource, PixelFormats.Bgra32, null, 0);
+				int stride = bitmapSource.PixelWidth * 4;
+				byte[] pixels = new byte[bitmapSource.PixelHeight * stride];
 				bitmapSource.CopyPixels(pixels, stride, 0);
 				System.Drawing.Bitmap image = editor.Image;
-				for (int i = 0; i < 16; i++)
+				for (int i = 0; i < 16 && i < bitmapSource.PixelWidth; i++)
 				{
-					for (int j = 0; j < 16; j++)
+					for (int j = 0; j < 16 && j < bitmapSource.PixelHeight; j++)
 					{
 						byte b = pixels[j * stride + i * 4 + 0];
 						byte g = pixels[j * stride + i * 4 + 1];
