@@ -1041,6 +1041,11 @@ namespace ZwRibbonControls
 
             if (bResult)
             {
+                if (cloneNode.ParentNode() != destNode)
+                {
+                    cloneNode.ParentNode().GetSubNode().Remove(cloneNode);
+                    destNode.Add(cloneNode);
+                }
                 item1.Items.Add(item2);
                 item2.Init(cloneNode);
                 item2.IsSelected = true;
@@ -1377,7 +1382,7 @@ namespace ZwRibbonControls
 
         private void AddDefaultQATItem(string sId, INode pParent, ZwTreeViewItem pZwParent)
         {
-            INode node = (pParent as ZwMenuNode).CreateNode<ZwQuickAccessToolbarStandardItem, ZwMenuNode>(false);
+            INode node = (pParent as ZwMenuNode).CreateNode<ZwQuickAccessToolbarStandardItem, ZwQATItemNode>(false);
             ZwQuickAccessToolbarStandardItem item1 = node.GetData() as ZwQuickAccessToolbarStandardItem;
             item1.Id = sId;
 
