@@ -847,14 +847,14 @@ namespace ZwRibbonControls
                             }
                         }
 
-                        int index = (node.GetData() as ZwRibbonElement).SubElements.IndexOf(element);
-                        if ((node.GetData() as ZwRibbonElement).Attrs.Keys.Contains("LargeImage") && index == 0)
+                        int index = temp.element.SubElements.IndexOf(element);
+                        if (temp.element.Attrs.Keys.Contains("LargeImage") && index == 0)
                         {
-                            (node.GetData() as ZwRibbonElement).Attrs["LargeImage"] = menuMacro.Macro.sLargeImage;
+                            temp.element.Attrs["LargeImage"] = menuMacro.Macro.sLargeImage;
                         }
-                        if ((node.GetData() as ZwRibbonElement).Attrs.Keys.Contains("SmallImage") && index == 0)
+                        if (temp.element.Attrs.Keys.Contains("SmallImage") && index == 0)
                         {
-                            (node.GetData() as ZwRibbonElement).Attrs["SmallImage"] = menuMacro.Macro.sSmallImage;
+                            temp.element.Attrs["SmallImage"] = menuMacro.Macro.sSmallImage;
                         }
                     }
                     if (!(node is GarreBex.ZwGroupMainCMDNode))
@@ -2401,7 +2401,7 @@ namespace ZwRibbonControls
             m_tmpWS.m_WSInfo.ribbon.lstTab.Clear();
             foreach (ZwTreeViewItem tabItem in Items)
             {
-                if ((bool)tabItem.m_check.IsChecked)
+                if (tabItem.m_check != null ? (bool)tabItem.m_check.IsChecked : m_check.IsChecked == true)
                 {
                     ZwRibbonTabSource tab = tabItem.Header as ZwRibbonTabSource;
 
