@@ -35,7 +35,10 @@ namespace GarreBex
             //获取缓存路径
             m_sPath = GetTempPath();
             //解压
-            UnCompress("", "");
+            if (!UnCompress("", ""))
+            {
+                return false;
+            }
             //设置config文件
             SetConfigFile();
             //加载WorkSpaceRoot节点
@@ -90,7 +93,10 @@ namespace GarreBex
             {
                 string sZipPath = GetTempPath();
                 ZwZip cZip = new ZwZip();
-                cZip.UnCompress(m_strFileName, sZipPath);
+                if (!cZip.UnCompress(m_strFileName, sZipPath))
+                {
+                    return false;
+                }
             }
             catch (System.Exception)
             {
