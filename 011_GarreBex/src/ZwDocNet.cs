@@ -790,8 +790,6 @@ namespace GarreBex
                     m_updateFlags |= UpdateFlags.MLeaderStyleInfo_Initialize;
                 }
             }
-            if (null != curDb)
-                curDb.Dispose();
         }
         #endregion
         #region 获得当前的文档/数据库相关的信息
