@@ -82,7 +82,14 @@ namespace GarreBex
                 return;
             }
 
-            (rowData.data as ZwRibbonElement).SubElements.Insert(nIndex,cur);
+            if (rowData.data is ZwRibbonRow)
+            {
+                (rowData.data as ZwRibbonRow).SubElements[0].SubElements.Insert(nIndex,cur);
+            }
+            else if (rowData.data is ZwRibbonElement)
+            {
+                (rowData.data as ZwRibbonElement).SubElements.Insert(nIndex,cur);
+            }
            
         }
 
@@ -137,7 +144,7 @@ namespace GarreBex
             rowData.SubElements.Remove(cur as ZwRibbonElement);
 
             int index = rowData.SubElements.IndexOf(pre as ZwRibbonElement);
-            if (index >= 0)
+            if (index >= 0 && !(GetData() is ZwRibbonRowNodeData && pChild.GetData() is ZwRibbonElement && pPreChild.GetData() is ZwRibbonElement))
             {
                 rowData.SubElements.Insert(index, cur as ZwRibbonElement);
             }
