@@ -33,7 +33,7 @@ namespace GarreBex
             foreach (ZwQuickAccessToolbarStandardItem stdItem in qat.Items)
             {
                 pMenu = new ZwQATItemNode(m_pFile);
-                pMenu.SetData(stdItem.Clone());
+                pMenu.SetData(stdItem);
 
                 pNode.Add(pMenu);
                 if (stdItem is ZwQuickAccessToolbarStandardItem2)
