@@ -217,7 +217,7 @@ namespace GarreBex
                     if ((element as RibbonButton).Tag is ZwWpfElement)
                     {
                         ZwWpfElement tag = (element as RibbonButton).Tag as ZwWpfElement;
-                        if (tag != null)
+                        if (tag != null && tag.GetCommand() != null)
                         {
                             ICommand pCmd = tag.GetCommand();
                             string sImgName = pCmd.GetCommandImage(EnumImageSize.small);
@@ -621,6 +621,10 @@ namespace GarreBex
             }
 
             ICommand pCmd = GetElementCommand(sMacroid);
+            if (pCmd == null)
+            {
+                return;
+            }
             if (sMacroid.ToUpper().Contains("WINSWITCH") || sMacroid.ToUpper().Contains("SHOWMAINMENU"))
             {
                 pCmd.SetCommandParameter(button);
@@ -750,6 +754,10 @@ namespace GarreBex
                 btnMenu.Name = sMacroid;
             }
             ICommand pCmd = GetElementCommand(sMacroid);
+            if (pCmd == null)
+            {
+                return;
+            }
             if (sMacroid.ToUpper().Contains("WINSWITCH")||sMacroid.ToUpper().Contains("SHOWMAINMENU"))
             {
                 pCmd.SetCommandParameter(btnMenu);
@@ -841,6 +849,10 @@ namespace GarreBex
             }
 
             ICommand pCmd = GetElementCommand(sMacroid);
+            if (pCmd == null)
+            {
+                return;
+            }
             if (sMacroid.ToUpper().Contains("WINSWITCH") || sMacroid.ToUpper().Contains("SHOWMAINMENU"))
             {
                 pCmd.SetCommandParameter(button);
@@ -979,6 +991,10 @@ namespace GarreBex
             }
 
             ICommand pCmd = GetElementCommand(sMacroid);
+            if (pCmd == null)
+            {
+                return;
+            }
             if (sMacroid.ToUpper().Contains("WINSWITCH") || sMacroid.ToUpper().Contains("SHOWMAINMENU"))
             {
                 pCmd.SetCommandParameter(button);
