@@ -81,6 +81,7 @@ namespace GarreBex
             }
             MemoryStream ms = new MemoryStream();
             iImagebitMap.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+            ms.Position = 0;
 
             tempInfor.iImage = new BitmapImage();
             tempInfor.iImage.BeginInit();
