@@ -174,6 +174,20 @@ namespace PelmeTor.Tests
         }
 
         [Fact]
+        public void TokenRefresh_RebuildsTheApi_AndLogoffEndsTheSignIn()
+        {
+            TelneTo.DeviceConfigContract contract = Connected().m_proxy;
+            object before = contract.Api;
+
+            contract.OnTokenExpired().Wait();
+            Assert.NotSame(before, contract.Api);
+
+            contract.Logoff();
+            Assert.False(contract.IsAuthorized);
+            contract.Logoff();
+        }
+
+        [Fact]
         public void Connect_WithoutTokenFile_AnswersFalse()
         {
             BaiduDevice device = CreateDevice(appToken: Path.Combine(m_work, "missing.token"));
