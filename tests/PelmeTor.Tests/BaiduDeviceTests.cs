@@ -115,6 +115,7 @@ namespace PelmeTor.Tests
             Assert.Equal(5, file.Size);
             Assert.Equal(Seeded.ToLocalTime(), file.LastModify);
             Assert.NotEqual(DateTime.MinValue, file.Creation);
+            Assert.Equal(DateTime.MinValue, device.CreateFile("new.txt").Creation);
 
             File.Delete(Path.Combine(m_remote, "a.txt"));
             Assert.False(file.Exists);
