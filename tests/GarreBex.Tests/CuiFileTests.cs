@@ -90,6 +90,18 @@ namespace GarreBex.Tests
         }
 
         [Fact]
+        public void LoadOfAMissingOrInvalidFileFails()
+        {
+            string dir = Path.GetDirectoryName(CopySample("Sample.cuix", "Unused"));
+            string bad = Path.Combine(dir, "Bad.cuix");
+            File.WriteAllText(bad, "not an archive");
+
+            // the file's folder is taken from its last backslash, as on Windows
+            Assert.False(new ZwAutoCADCUIFile().Load(Path.Combine(dir, "Missing.cuix").Replace('/', '\\')));
+            Assert.False(new ZwAutoCADCUIFile().Load(bad.Replace('/', '\\')));
+        }
+
+        [Fact]
         public void NewEmptyFileLoads()
         {
             string dir = Path.GetDirectoryName(CopySample("Sample.cuix", "Unused")) + Path.DirectorySeparatorChar;

@@ -125,5 +125,34 @@ namespace GarreBex.Tests
             Assert.Equal(new[] { "BTN_0004" }, copied.SubElements.Select(e => e.Attrs["UID"].ToString()));
             Assert.Equal(copied.SubElements, rowCopy.GetSubNode().Select(n => n.GetData()));
         }
+
+        [Fact]
+        public void ButtonsSwappedInARowMoveAndAreNotCopied()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "SwapSample")));
+            ZwRibbonGroupNode draw = (ZwRibbonGroupNode)Child<ZwGroupRootNode>(Child<ZwRibbonNode>(new ZwRootNode(file))).GetSubNode()[0];
+            ZwGroupRowNode row = Child<ZwGroupRowNode>(draw);
+
+            row.ExChangeNode(row.GetSubNode()[1], row.GetSubNode()[0]);
+
+            ZwRibbonElement data = (ZwRibbonElement)((ZwRibbonRowNodeData)row.GetData()).data;
+            Assert.Equal(new[] { "BTN_0002", "BTN_0001" }, data.SubElements.Select(e => e.Attrs["UID"].ToString()));
+            Assert.Equal(data.SubElements, row.GetSubNode().Select(n => n.GetData()));
+        }
+
+        [Fact]
+        public void ItemRemovedFromACopiedQuickAccessToolbarLeavesIt()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "QatCopySample")));
+            ZwQATNode qat = (ZwQATNode)Child<ZwQATRootNode>(new ZwRootNode(file)).GetSubNode()[0];
+
+            INode copy = qat.Clone();
+            copy.ReMove(copy.GetSubNode()[0]);
+
+            Assert.Equal(3, ((ZwQuickAccessToolbar)copy.GetData()).Items.Count);
+            Assert.Equal(((ZwQuickAccessToolbar)copy.GetData()).Items, copy.GetSubNode().Select(n => n.GetData()));
+        }
     }
 }
