@@ -115,6 +115,7 @@ namespace PelmeTor.Tests
             Assert.Equal(5, file.Size);
             Assert.Equal(Seeded.ToLocalTime(), file.LastModify);
             Assert.NotEqual(DateTime.MinValue, file.Creation);
+            Assert.Equal(DateTime.MinValue, device.CreateFile("new.txt").Creation);
 
             File.Delete(Path.Combine(m_remote, "a.txt"));
             Assert.False(file.Exists);
@@ -171,6 +172,20 @@ namespace PelmeTor.Tests
             Assert.True(device.m_proxy.GetAuthorizedUserInfo(info));
 
             Assert.Equal(m_service.UserName, info["UserName"]);
+        }
+
+        [Fact]
+        public void TokenRefresh_RebuildsTheApi_AndLogoffEndsTheSignIn()
+        {
+            TelneTo.DeviceConfigContract contract = Connected().m_proxy;
+            object before = contract.Api;
+
+            contract.OnTokenExpired().Wait();
+            Assert.NotSame(before, contract.Api);
+
+            contract.Logoff();
+            Assert.False(contract.IsAuthorized);
+            contract.Logoff();
         }
 
         [Fact]
