@@ -12,7 +12,7 @@ Module GroupObject_Module
         Using acAppDoc.LockDocument()
             Using acTrans As Transaction = acDoc.TransactionManager.StartTransaction()
                 Dim groupDict As DBDictionary = acTrans.GetObject(acDoc.GroupDictionaryId, OpenMode.ForWrite)
-                Dim grp As New Group(Utils.FromZRX.LoadRes(370, "Super Hatch"), True)
+                Dim grp As New Group(Utils.FromZRX.LoadRes(AppRes.IDS_SPH_SPH, "Super Hatch"), True)
                 grp.SetAnonymous()
                 groupDict.SetAt("*", grp)
                 acTrans.AddNewlyCreatedDBObject(grp, True)

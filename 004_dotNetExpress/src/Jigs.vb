@@ -21,7 +21,7 @@ Public Class UCSGetCornerHelper
     End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
-        Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(334, "Other corner:"))
+        Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(AppRes.IDS_SPH_OtherCorner, "Other corner:"))
         jppo.UseBasePoint = True
         jppo.BasePoint = _basePt
         Return JigCursor.Acquire(prompts, jppo, _curPt)
@@ -60,7 +60,7 @@ Public Class BlockPreviewHelper
     End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
-        Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(322, "Specify insertion point:"))
+        Dim jppo As New JigPromptPointOptions(vbNewLine & Utils.FromZRX.LoadRes(AppRes.IDS_SPH_SpecifyInsertPoint, "Specify insertion point:"))
         Return JigCursor.Acquire(prompts, jppo, _curPt)
     End Function
 
