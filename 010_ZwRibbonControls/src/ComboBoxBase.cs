@@ -75,7 +75,7 @@ namespace ZwRibbonControls
             }
 
             //设备消息感兴趣---->范围
-            ZwWpfHelp.m_MsgCenter.RegistObject((object)this, iMinRegMessage, iMaxRegMessage);
+            ZwWpfHelp.m_MsgCenter.RegistObject(this, iMinRegMessage, iMaxRegMessage);
         }
 
         public void RaiseEvent(EnumEvent eEvent, ZwWpfEventArgs e)
@@ -95,7 +95,7 @@ namespace ZwRibbonControls
             }
             if (handle != null)
             {
-                handle((object)this, e);
+                handle(this, e);
             }
         }
 
@@ -116,7 +116,7 @@ namespace ZwRibbonControls
 
         protected void SendMessage(Object oTarget, MsgType nId, object wParam, object lParam)
         {
-            ((IZwWpfMsg)this).SendMessage(this, oTarget, nId, wParam, lParam);
+            SendMessage(this, oTarget, nId, wParam, lParam);
         }
         protected void SendMessage(MsgType nId, object wParam, object lParam)
         {
@@ -146,7 +146,7 @@ namespace ZwRibbonControls
         {
             if (this.MessageProcudureEvent != null)
             {
-                this.MessageProcudureEvent((object)this, e);
+                this.MessageProcudureEvent(this, e);
             }
         }
         #endregion

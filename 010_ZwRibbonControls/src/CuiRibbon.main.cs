@@ -424,14 +424,14 @@ namespace ZwRibbonControls
         private ImageSource GetImageFromFile(string sName)
         {
             BitmapImage result = null;
-            string text = sName + ".bmp";
+            string sTempName = sName + ".bmp";
             ZwCUIFile pCuiFile = (mainTree == null) ? null : mainTree.MainCuiFile as ZwCUIFile;
             if (pCuiFile != null)
             {
-                string text2 = Path.GetTempPath() + pCuiFile.MenuFileName + "\\" + text;
-                if (File.Exists(text2))
+                string tempPath = Path.GetTempPath() + pCuiFile.MenuFileName + "\\" + sTempName;
+                if (File.Exists(tempPath))
                 {
-                    result = new BitmapImage(new Uri(text2, UriKind.Absolute));
+                    result = new BitmapImage(new Uri(tempPath, UriKind.Absolute));
                 }
             }
             return result;
@@ -441,18 +441,18 @@ namespace ZwRibbonControls
         private ImageSource GetImageFromFile2(string sName, System.Drawing.Size size)
         {
             ImageSource result = null;
-            string text = sName + ".ico";
+            string sTempName = sName + ".ico";
             ZwCUIFile pCuiFile = (mainTree == null) ? null : mainTree.MainCuiFile as ZwCUIFile;
             if (pCuiFile != null)
             {
                 try
                 {
-                    string text2 = Path.GetTempPath() + pCuiFile.MenuFileName + "\\" + text;
-                    if (File.Exists(text2))
+                    string tempPath = Path.GetTempPath() + pCuiFile.MenuFileName + "\\" + sTempName;
+                    if (File.Exists(tempPath))
                     {
-                        foreach (BitmapFrame frame in new IconBitmapDecoder(new Uri(text2, UriKind.Absolute), BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default).Frames)
+                        foreach (BitmapFrame frame in new IconBitmapDecoder(new Uri(tempPath, UriKind.Absolute), BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default).Frames)
                         {
-                            if (frame.Width == (double)size.Width && frame.Height == (double)size.Height)
+                            if (frame.Width == size.Width && frame.Height == size.Height)
                             {
                                 result = frame;
                                 break;
