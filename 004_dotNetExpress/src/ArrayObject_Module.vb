@@ -71,7 +71,7 @@ Module ArrayObject_Module
                 acDBObjCollLvlsID.Add(InsertedBlockID)
 
                 '将第一列阵列元素加入集合
-                For i = 1 To nColumns
+                For i = 1 To nColumns - 1
 
                     acEntClone = CType(InsertedBlock.Clone, Entity)
                     acDBObjColl0.Add(CType(acEntClone, DBObject))
@@ -96,7 +96,7 @@ Module ArrayObject_Module
                 For Each acEntClone1 In acDBObjColl0
 
                     '将每一行的元素加入集合
-                    For j = 1 To nRows
+                    For j = 1 To nRows - 1
                         ' This clones an item that has already been moved, so the row shift stacks
                         ' on top of its first-pass position.
                         acEntClone2 = CType(acEntClone1.Clone, Entity)

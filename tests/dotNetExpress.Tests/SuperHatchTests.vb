@@ -124,7 +124,7 @@ Public Class SuperHatchTests
         ArrayObject_Module.ArrayObject(0, id, 10, 10, 2, 3)
 
         Dim ids As ObjectIdCollection = ArrayObject_Module.acDBObjCollLvlsID
-        Assert.Equal(12, ids.Count)
+        Assert.Equal(6, ids.Count)
         Dim places As New List(Of String)
         For Each tileId As ObjectId In ids
             Dim p As Point3d = dwg.Open(Of BlockReference)(tileId).Position
@@ -132,8 +132,8 @@ Public Class SuperHatchTests
         Next
         places.Sort()
         Dim expected As New List(Of String)
-        For c As Integer = 0 To 3
-            For r As Integer = 0 To 2
+        For c As Integer = 0 To 2
+            For r As Integer = 0 To 1
                 expected.Add(c * 10 & "," & r * 10)
             Next
         Next
@@ -143,7 +143,7 @@ Public Class SuperHatchTests
 
     ''' <summary>Tiles at x 0..30, y 0..20 (step 10) and a boundary box from (5,5) to (25,15).</summary>
     Private Function ArrayAndBoundary(ByVal dwg As Drawing, ByRef boundPts As Point3dCollection) As ObjectIdCollection
-        ArrayObject_Module.ArrayObject(0, dwg.Tile(0, 0), 10, 10, 2, 3)
+        ArrayObject_Module.ArrayObject(0, dwg.Tile(0, 0), 10, 10, 3, 4)
         boundPts = New Point3dCollection({New Point3d(5, 5, 0), New Point3d(25, 5, 0), New Point3d(25, 15, 0), New Point3d(5, 15, 0)})
         Dim bound As New Polyline()
         For i As Integer = 0 To 3
