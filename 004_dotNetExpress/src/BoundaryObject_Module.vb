@@ -97,8 +97,8 @@ Module BoundaryObject_Module
                 ' 0..10. If that step covers less than 1 unit, the step becomes the parameter at
                 ' distance 1, capped at a third of the range.
                 Dim dT As Double = (crv.EndParam - crv.StartParam) / 50
-                If (crv.GetDistanceAtParameter(dT) < 1) Then
-                    dT = crv.GetParameterAtDistance(1)
+                If (crv.GetDistanceAtParameter(crv.StartParam + dT) < 1) Then
+                    dT = crv.GetParameterAtDistance(1) - crv.StartParam
                     If (dT > (crv.EndParam - crv.StartParam) / 3) Then
                         dT = (crv.EndParam - crv.StartParam) / 3
                     End If
@@ -250,7 +250,9 @@ Module BoundaryObject_Module
                             If Not TypeOf ent Is Polyline Then
                                 ' Any other boundary type is exploded and joined into one
                                 ' polyline.
+                                Dim origEnt As Entity = ent
                                 ent = getBoundPolyline(ent)
+                                origEnt.Dispose()
                             End If
                             pxrValue = curSpace.AppendEntity(ent)
                             acTrans.AddNewlyCreatedDBObject(ent, True)
@@ -283,6 +285,8 @@ Module BoundaryObject_Module
                                 ExtPl.Closed = True
                                 HatchBoundExts = ExtPl.Bounds.GetValueOrDefault()
                             End If
+                        Else
+                            entitySet(ix).Dispose()
                         End If
                     Next
 
