@@ -242,14 +242,18 @@ Partial Public Class GEViewer
             Dim hBMP As IntPtr = NativeMethods.CreateCompatibleBitmap(hDDC, w, h)
             Dim hCDC As IntPtr = NativeMethods.CreateCompatibleDC(hDDC)
 
-            NativeMethods.SelectObject(hCDC, hBMP)
-            NativeMethods.BitBlt(hCDC, 0, 0, w, h, hDDC, 0, 0, 13369376)
+            Try
+                NativeMethods.SelectObject(hCDC, hBMP)
+                NativeMethods.BitBlt(hCDC, 0, 0, w, h, hDDC, 0, 0, 13369376)
 
-            Using bmp As System.Drawing.Bitmap = System.Drawing.Image.FromHbitmap(hBMP)
-                bmp.Save(expFName)
-                NativeMethods.DeleteDC(hDDC)
+                Using bmp As System.Drawing.Bitmap = System.Drawing.Image.FromHbitmap(hBMP)
+                    bmp.Save(expFName)
+                End Using
+            Finally
                 NativeMethods.DeleteDC(hCDC)
-            End Using
+                NativeMethods.DeleteObject(hBMP)
+                NativeMethods.ReleaseDC(GEHrender, hDDC)
+            End Try
 
         End If
     End Sub
