@@ -18,7 +18,7 @@ Public Class GeContainer
         ' Host1.Child must already hold a GEViewer here; the cast fails on anything else.
         Dim ge As GEViewer = CType(Me.Host1.Child, GEViewer)
         If (m.Msg = WM_MouseWheel And ge.isGeStarted) Then
-            Utils.NativeMethods.PostMessage(ge.GEHrender, WM_MouseWheel, CInt(m.WParam), CInt(m.LParam))
+            Utils.NativeMethods.PostMessage(ge.GEHrender, WM_MouseWheel, CInt((m.WParam.ToInt64() << 32) >> 32), CInt(m.LParam))
 
         ElseIf (m.Msg = WM_SYSCOMMAND AndAlso CInt(m.WParam) = SC_DOUBLECLICK) Then
             ' Returning True discards this system command, so it never reaches the form.
