@@ -159,9 +159,9 @@ Partial Public Class MainDlg
     Private Function GetBrowseEntResult(ByRef browseEnt As Windows.Forms.OpenFileDialog)
 
         browseEnt.DefaultExt = ".dwg"
-        browseEnt.Filter = "dxf files (*.dxf)|*.dxf|dwg files (*.dwg)|*.dwg"
-        ' FilterIndex is one-based, so 2 preselects the DWG filter.
-        browseEnt.FilterIndex = 2
+        browseEnt.Filter = "dwg files (*.dwg)|*.dwg"
+        ' FilterIndex is one-based, so 1 preselects the DWG filter.
+        browseEnt.FilterIndex = 1
         browseEnt.RestoreDirectory = True
         Dim result As Windows.Forms.DialogResult = browseEnt.ShowDialog
         Return result
@@ -206,10 +206,9 @@ Partial Public Class MainDlg
         Dim result As Windows.Forms.DialogResult = GetBrowseEntResult(browseEnt)
         If (result = Windows.Forms.DialogResult.OK) Then
             '得到块的全路径
-            If firstBrowseBlk Then
-                firstBrowseBlk = False
-            Else
+            If Not firstBrowseBlk Then
                 blockNameList.RemoveAt(0)
+                firstBrowseBlk = True
             End If
             tempBlockPath = browseEnt.FileName
             Dim blockobject As New BlockObjectDatas()
@@ -223,6 +222,7 @@ Partial Public Class MainDlg
                 block_name_value.SelectedIndex = blockNameList.IndexOf(blockobject)
             Else
                 blockNameList.Insert(0, blockobject)
+                firstBrowseBlk = False
                 block_name_value.SelectedIndex = 0
             End If
             block_path_string.Content = tempBlockPath
@@ -247,10 +247,9 @@ Partial Public Class MainDlg
         Dim result As Windows.Forms.DialogResult = GetBrowseEntResult(browseEnt)
         If (result = Windows.Forms.DialogResult.OK) Then
             '得到外部参照的全路径
-            If firstBrowseXrf Then
-                firstBrowseXrf = False
-            Else
+            If Not firstBrowseXrf Then
                 xrefNameList.RemoveAt(0)
+                firstBrowseXrf = True
             End If
 
             tempXrefPath = browseEnt.FileName
@@ -271,6 +270,7 @@ Partial Public Class MainDlg
                     ' The preview is read from the file only for a new entry.
                     xrefObj.BitMap = getXrefPreview(xrefObj.FullName)
                     xrefNameList.Insert(0, xrefObj)
+                    firstBrowseXrf = False
                     xref_name_value.SelectedIndex = 0
                 End If
             End If
@@ -440,7 +440,7 @@ Partial Public Class MainDlg
         End If
         If image_scale_onScreen.IsChecked = False Then
             counter1 += 1
-            If Not IsNumeric(x_image_scale_value.Text) Or x_image_scale_value.Text = "" Then
+            If Not IsNumeric(x_image_scale_value.Text) Or x_image_scale_value.Text = "" OrElse CDbl(x_image_scale_value.Text) = 0 Then
                 Dim warningMess As String = FromZRX.LoadRes(320, "Invalid scale value.")
                 WarningBox(warningMess)
             Else
@@ -511,7 +511,7 @@ Partial Public Class MainDlg
         Dim xrefName As String = xref_name_value.SelectedItem.XrefName
         Dim ZcDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ZcCurDb As Database = ZcDoc.Database
-        Dim CaseIndx As Int16 = CaseCondiction(xrefName, ZcDoc, ZcCurDb, tempXrefPath)
+        Dim CaseIndx As Int16 = CaseCondiction(xrefName, ZcDoc, ZcCurDb, If(String.Equals(xrefName, System.IO.Path.GetFileNameWithoutExtension(tempXrefPath), StringComparison.OrdinalIgnoreCase), tempXrefPath, ""))
         '判断当前名字的块属于存在还是不存在的block，以区分操作
         Dim objID As New ObjectId
         Select Case CaseIndx
@@ -583,6 +583,9 @@ Partial Public Class MainDlg
             End If
             HatchBoundPlineID = BoundaryObject_Module.BoundaryObject(entRotationAng)
             If (HatchBoundPlineID = Nothing) Then
+                If InsertedEntID <> Nothing Then
+                    DeleteBlock(InsertedEntID)
+                End If
                 Exit Sub
             End If
             Dim newBoundId As ObjectId = Nothing
@@ -666,7 +669,7 @@ Partial Public Class MainDlg
     ''' <summary>
     ''' Returns 1 when a path is given and the name is already in the block table, 2 when a path is
     ''' given and the name is new, and 3 when there is no path, so the existing definition is used.
-    ''' For xrefs the path is tempXrefPath, which stays set after any browse.
+    ''' For xrefs the path is tempXrefPath only while the browsed name is selected.
     ''' </summary>
     Private Function CaseCondiction(ByVal EntName As String, ByVal ZcDoc As Document, ByVal ZcCurDb As Database, ByVal EntPath As String) As Object
         Dim CaseIndx As Int16
@@ -984,14 +987,14 @@ Partial Public Class MainDlg
     Private Function DefineDWGBlock(ByVal BlockPath As String, ByVal BlockName As String) As Object
         Dim ZcDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ZcCurDb As Database = ZcDoc.Database
-        Dim Db As New Database(False, True)
-        Db.ReadDwgFile(BlockPath, IO.FileShare.Read, True, "")
-        Using ZcDoc.LockDocument()
-            ' Insert copies the side database into a block named BlockName, replacing a definition
-            ' of that name; case 1 relies on this to redefine.
-            Dim id As ObjectId = ZcCurDb.Insert(BlockName, Db, True)
-            Db.Dispose()
-            Return id
+        Using Db As New Database(False, True)
+            Db.ReadDwgFile(BlockPath, IO.FileShare.Read, True, "")
+            Using ZcDoc.LockDocument()
+                ' Insert copies the side database into a block named BlockName, replacing a definition
+                ' of that name; case 1 relies on this to redefine.
+                Dim id As ObjectId = ZcCurDb.Insert(BlockName, Db, True)
+                Return id
+            End Using
         End Using
     End Function
     Private Function DefineDWGXref(ByVal XrefName As String) As Object
