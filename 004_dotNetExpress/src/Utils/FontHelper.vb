@@ -41,14 +41,15 @@ Namespace Utils
 
         End Function
         Private Shared Function getFontName(ByVal fontfilename As String) As String
-            Dim fonts As New PrivateFontCollection()
-            Try
-                fonts.AddFontFile(fontfilename)
-            Catch ex As Exception
-                ' Files that cannot be loaded as fonts report an empty name.
-                Return ""
-            End Try
-            Return fonts.Families(0).Name
+            Using fonts As New PrivateFontCollection()
+                Try
+                    fonts.AddFontFile(fontfilename)
+                Catch ex As Exception
+                    ' Files that cannot be loaded as fonts report an empty name.
+                    Return ""
+                End Try
+                Return fonts.Families(0).Name
+            End Using
         End Function
 
         Public Shared Function getFontDir() As String
