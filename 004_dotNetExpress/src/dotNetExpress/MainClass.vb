@@ -20,6 +20,7 @@ Public Class MainClass
         gt.ShowInTaskbar = False
 
         EvnotecApp.ShowModalDialog(gt)
+        gt.Dispose()
         ge = Nothing
         Utils.FromZRX.FlushDisplay()
     End Sub
@@ -34,6 +35,7 @@ Public Class MainClass
         ft.ShowInTaskbar = False
 
         EvnotecApp.ShowModalDialog(ft)
+        ft.Dispose()
         w = Nothing
     End Sub
     <EvnoTec.ZaldeLix.Runtime.CommandMethod("DOTNETEXPRESS", "SuperHatch", CommandFlags.Modal)> _
