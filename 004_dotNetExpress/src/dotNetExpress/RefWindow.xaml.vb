@@ -607,6 +607,8 @@ Public Class RefWindow
             ' Nodes in tempItems and rows in Datas are dropped on failure, but the IDs already
             ' taken from n stay used.
             MsgBox(DrawingName + FromZRX.LoadRes(274, " is failed to open!") + vbNewLine + FromZRX.LoadRes(275, " It might be using."), , FromZRX.LoadRes(306, "Reference Manager"))
+        Finally
+            newdb.Dispose()
         End Try
 
     End Sub
@@ -912,7 +914,9 @@ Public Class RefWindow
                     Try
                         ' A hit here sets only the status. FoundPath stays "" because the returned
                         ' path is not kept.
-                        HostService.FindFile(refName, New Database(), FindFileHint.EmbeddedImageFile)
+                        Using searchDb As New Database()
+                            HostService.FindFile(refName, searchDb, FindFileHint.EmbeddedImageFile)
+                        End Using
                         ''file  is in search paths
                         foundPath = FromZRX.LoadRes(278, "Found in different location")
                     Catch ex As EvnoTec.ZaldeLix.Runtime.Exception
@@ -1148,7 +1152,7 @@ Public Class RefWindow
         For i As Integer = 0 To AllList.Count - 1
             ' Host names are compared without case. Each xref row also pulls in the rows of the
             ' drawing it resolved to.
-            If (AllList(i).HostDrawing.ToUpper = selectText.ToUpper) Then
+            If (AllList(i).HostDrawing.ToUpper = selectText.ToUpper) AndAlso Not TempList.Any(Function(d) d Is AllList(i)) Then
                 ''finds datas to be added to the blankListView
                 TempList.Add(AllList(i))
                 If AllList(i).Type = FromZRX.LoadRes(273, "Xrefs") Then
@@ -1224,7 +1228,6 @@ Public Class RefWindow
             Dim oFolderPath As String = FandR.OfolderPath
             ' Counts rows whose saved path changed.
             Dim countDrawings As Integer = 0
-            Dim ndb As New Database
             Dim SItemList As New ObservableCollection(Of ObjectDatas)
             If TypeOf BlankListView.ItemsSource Is ObservableCollection(Of ObjectDatas) Then
                 If BlankListView.SelectedItems.Count > 0 Then
@@ -1390,7 +1393,7 @@ Public Class RefWindow
 
                             Case (FromZRX.LoadRes(273, "Xrefs"))
                                 'For all xrefs, checks to see if the item was loaded
-                                sitem.IsLoaded = AddedFiles.Contains(sitem.FoundPath.ToUpper)
+                                sitem.IsLoaded = AddedFiles.Contains(getFullPath(sitem.FoundPath, sitem.FileName).ToUpper)
 
                                 Dim pbtr As BlockTable = CType(ZcTran.GetObject(newdb.BlockTableId, OpenMode.ForWrite), BlockTable)
                                 For Each btrId As ObjectId In pbtr
@@ -1490,6 +1493,8 @@ nextSitem:
                 Me.Cursor = System.Windows.Input.Cursors.Arrow
                 MsgBox(filename + FromZRX.LoadRes(282, " is failed to save!"), , FromZRX.LoadRes(306, "Reference Manager"))
                 Me.Cursor = System.Windows.Input.Cursors.Wait
+            Finally
+                newdb.Dispose()
             End Try
         Next
 
@@ -1559,6 +1564,7 @@ nextSitem:
             End Try
         End If
 
+        newdb.Dispose()
         Return Status
 
     End Function
