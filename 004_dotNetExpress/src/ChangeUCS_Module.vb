@@ -62,6 +62,8 @@ Module ChangeUCS_Module
             ' Only ZaldeLix runtime exceptions fall back to identity. Other exceptions propagate to
             ' the caller.
             Return Matrix3d.Identity
+        Finally
+            ZcDb.Dispose()
         End Try
     End Function
 End Module
