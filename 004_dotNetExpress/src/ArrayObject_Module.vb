@@ -74,7 +74,7 @@ Module ArrayObject_Module
                 For i = 1 To nColumns - 1
 
                     acEntClone = CType(InsertedBlock.Clone, Entity)
-                    acDBObjColl0.Add(CType(acEntClone, DBObject))
+                    acDBObjColl0.Add(acEntClone)
                     CalPtMove(acPt2dArrayBase, dArrayAng, ColumnOffset, i, acEntClone, ZcBlkTblRec, acTrans)
                 Next i
 

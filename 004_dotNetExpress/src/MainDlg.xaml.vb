@@ -456,7 +456,7 @@ Partial Public Class MainDlg
             Else
                 ang = image_angle_value.Text
                 ' Degrees to radians: 90 becomes about 1.5708.
-                ang = 3.1415926535897931 * ang / 180.0
+                ang = Math.PI * ang / 180.0
                 counter2 += 1
             End If
         End If
@@ -1228,7 +1228,7 @@ Partial Public Class MainDlg
             blockParam.Add(x_block_scale_value.Text)
             blockParam.Add(x_block_scale_value.Text)
             Dim blkAng As Double = block_angle_value.Text
-            blockParam.Add(3.1415926535897931 * blkAng / 180.0)
+            blockParam.Add(Math.PI * blkAng / 180.0)
             ' The dialog closes only when every value is valid, so after a warning it stays open
             ' for correction.
             Me.Close()
@@ -1286,7 +1286,7 @@ Partial Public Class MainDlg
                 WarningBox(warningMess)
             Else
                 ang = xref_angle_value.Text
-                ang = 3.1415926535897931 * ang / 180.0
+                ang = Math.PI * ang / 180.0
                 counter2 += 1
             End If
         End If
