@@ -47,6 +47,7 @@ namespace PelmeTor
         public static readonly string s_sTo = "to";
 
         public static readonly string s_sKeyword = "wd";
+        public static readonly string s_sRecursive = "re";
 
         /// <summary>
         /// Base URL (http allowed) that takes the place of the Baidu hosts in every service address;

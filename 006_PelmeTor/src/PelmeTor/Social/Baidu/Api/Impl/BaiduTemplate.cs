@@ -381,7 +381,7 @@ namespace PelmeTor.Social.Baidu.Api.Impl
             requestParams.Add(BaiduUtility.s_sMethod, "search");
             requestParams.Add(BaiduUtility.s_sFilePath, path);
             requestParams.Add(BaiduUtility.s_sKeyword, keyword);
-            requestParams.Add(BaiduUtility.s_sKeyword, searchAll? "0": "1");
+            requestParams.Add(BaiduUtility.s_sRecursive, searchAll? "0": "1");
             requestParams.Add(BaiduUtility.s_sAccessToken, AccessToken);
 
             var result = this.RestTemplate.PostForObjectAsync<JsonObject>(BuildUri(BaiduUtility.s_sScopeFile, requestParams, OperationType.Normal), null);
