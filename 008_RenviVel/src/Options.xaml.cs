@@ -62,7 +62,7 @@ namespace RenviVel
         private void ButtonCancel_Click(object sender, RoutedEventArgs e) 
         { DialogResult = false; Close(); }
         private void ButtonApply_Click(object sender, RoutedEventArgs e) 
-        { DialogResult = true; }
+        { }
         
      }
 }
