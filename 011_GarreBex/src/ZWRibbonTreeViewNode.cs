@@ -277,9 +277,9 @@ namespace GarreBex
                 object value = (pChild.GetData() as ZwRibbonRowNodeData).data;
 
                 ZwRibbonPanelSource pSource = this.GetData() as ZwRibbonPanelSource;
-                if(value == pSource.Row1.SubElements[0])
+                if(pSource.Row1.SubElements.Remove(value as ZwRibbonElement))
                 {
-                    pSource.Row1 = null;
+                    return;
                 }
 
                 foreach(ZwRibbonRow row in pSource.Row2)

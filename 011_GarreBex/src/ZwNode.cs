@@ -163,6 +163,8 @@ namespace GarreBex
         {
             if(nIndex<0 ||nIndex > (m_SubNodes.Count -1))
                 return;
+            (pNode as ZwNode).m_pParentNode = this;
+            (pNode as ZwNode).m_nLevel = this.m_nLevel + 1;
             m_SubNodes.Insert(nIndex,pNode);
         }
 

@@ -142,6 +142,40 @@ namespace GarreBex.Tests
         }
 
         [Fact]
+        public void ButtonInsertedIntoARowJoinsTheRowAndItsData()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "InsertSample")));
+            ZwRibbonGroupNode draw = (ZwRibbonGroupNode)Child<ZwGroupRootNode>(Child<ZwRibbonNode>(new ZwRootNode(file))).GetSubNode()[0];
+            ZwGroupRowNode row = Child<ZwGroupRowNode>(draw);
+            ZwMenuItemNode button = new ZwMenuItemNode(file);
+            button.SetData(new ZwRibbonElement(true) { CtrName = "RibbonCommandButton" });
+
+            row.InsertAt(0, button);
+
+            Assert.Same(row, button.ParentNode());
+            Assert.Equal(row.GetLevel() + 1, button.GetLevel());
+            Assert.Same(button.GetData(), ((ZwRibbonElement)((ZwRibbonRowNodeData)row.GetData()).data).SubElements[0]);
+        }
+
+        [Fact]
+        public void RowsRemovedFromAPanelLeaveItsOtherRows()
+        {
+            ZaldeLixCUIFile file = new ZaldeLixCUIFile();
+            Assert.True(file.Load(CuiFileTests.CopySample("Sample.cuix", "RowRemoveSample")));
+            ZwRibbonGroupNode draw = (ZwRibbonGroupNode)Child<ZwGroupRootNode>(Child<ZwRibbonNode>(new ZwRootNode(file))).GetSubNode()[0];
+            List<ZwGroupRowNode> rows = draw.GetSubNode().OfType<ZwGroupRowNode>().ToList();
+
+            // the first row of the first section, then the row after the break
+            draw.ReMove(rows[0]);
+            draw.ReMove(rows[2]);
+
+            ZwRibbonPanelSource panel = (ZwRibbonPanelSource)draw.GetData();
+            Assert.Equal(new[] { "ROW_0005" }, panel.Row1.SubElements.Select(e => e.Attrs["UID"].ToString()));
+            Assert.Empty(panel.Row2);
+        }
+
+        [Fact]
         public void ItemRemovedFromACopiedQuickAccessToolbarLeavesIt()
         {
             ZaldeLixCUIFile file = new ZaldeLixCUIFile();
