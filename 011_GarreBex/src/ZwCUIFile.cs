@@ -849,6 +849,7 @@ namespace GarreBex
                                     macro.CLICommand.xlate = false;
                                 }
                                 macro.CLICommand.UID = pCommand.Attributes[ACAD_UID] == null ? string.Empty : pCommand.Attributes[ACAD_UID].Value.ToString();
+                                macro.CLICommand.sText = pCommand.InnerText;
                             }
                             pCommand = pSubChild.SelectSingleNode(ACAD_ToolTip);
                             if (pCommand != null && pCommand.Attributes[ACAD_HelpTopic] != null)
@@ -1516,7 +1517,7 @@ namespace GarreBex
             foreach (ZwWSRibbonPanelSourceReference pPanel in tabRef.lstPanel)
             {
                 XmlElement pPanelSource = CreateElement(ACAD_WSRibbonPanelSourceReference, ACAD_PanelId, ACAD_Orientation, ACAD_Show, ACAD_xval, ACAD_yval, ACAD_FloatingGroup,
-                    ACAD_FloatingOrder, ACAD_FloatingOrientation, ACAD_UID);
+                    ACAD_FloatingOrder, ACAD_FloatingOrientation, ACAD_PanelResizeOrder, ACAD_UID);
                 XmlElement pPMDRev = CreateElement(ACAD_ModifiedRev, ACAD_MajorVersion, ACAD_MinorVersion, ACAD_UserVersion);
                 pPanelSource.AppendChild(pPMDRev);
                 pTab.AppendChild(pPanelSource);
@@ -1529,6 +1530,7 @@ namespace GarreBex
                 pPanelSource.Attributes[ACAD_FloatingGroup].Value = pPanel.FloatingGroup.ToString();
                 pPanelSource.Attributes[ACAD_FloatingOrder].Value = pPanel.FloatingOrder.ToString();
                 pPanelSource.Attributes[ACAD_FloatingOrientation].Value = pPanel.FloatingOrientation;
+                pPanelSource.Attributes[ACAD_PanelResizeOrder].Value = pPanel.PanelResizeOrder.ToString();
                 pPanelSource.Attributes[ACAD_UID].Value = pPanel.UID;
                 WriteMDVersion(pPMDRev, pPanel.ModifiedRev);
             }
@@ -1802,6 +1804,10 @@ namespace GarreBex
             {
                 pItem = WriteSeparator(element);
             }
+            else if (string.Compare(element.CtrName, ACAD_RibbonDataBoundDropDown, true) == 0)
+            {
+                pItem = WriteDataBoundDropDown(element);
+            }
             return pItem;
         }
         protected List<XmlElement> WriteRibbonRow(List<ZwRibbonRow> rows)
@@ -2014,6 +2020,21 @@ namespace GarreBex
                 }
                 catch (Exception)
                 {
+                }
+            }
+            return pItem;
+        }
+        protected XmlElement WriteDataBoundDropDown(ZwRibbonElement element)
+        {
+            XmlElement pItem = CreateElement(ACAD_RibbonDataBoundDropDown, element.Attrs.Keys.ToArray());
+            XmlElement pIMD = CreateElement(ACAD_ModifiedRev, ACAD_MajorVersion, ACAD_MinorVersion, ACAD_UserVersion);
+            WriteMDVersion(pIMD, element.ModifiedRev);
+            pItem.AppendChild(pIMD);
+            foreach (var item in element.Attrs)
+            {
+                if (item.Value != null)
+                {
+                    pItem.Attributes[item.Key].Value = item.Value.ToString();
                 }
             }
             return pItem;

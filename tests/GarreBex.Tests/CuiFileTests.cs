@@ -32,10 +32,10 @@ namespace GarreBex.Tests
             foreach (ZwWorkSpaceInfo ws in file.m_WorkSpaceInfo)
                 sb.AppendLine("workspace " + ws.UID + " " + ws.Name.sText + " default=" + ws.DefaultWorkspace
                     + " qat=" + string.Join(",", ws.qat.Select(q => q.ToolbarId))
-                    + " tabs=" + string.Join(",", ws.ribbon.lstTab.Select(t => t.TabId + "(" + string.Join(",", t.lstPanel.Select(p => p.PanelId)) + ")")));
+                    + " tabs=" + string.Join(",", ws.ribbon.lstTab.Select(t => t.TabId + "(" + string.Join(",", t.lstPanel.Select(p => p.PanelId + ":" + p.PanelResizeOrder)) + ")")));
             foreach (ZwMacroGroup g in file.m_MenuGroup.MacroGroup)
                 foreach (ZwMenuMacro m in g.Macros)
-                    sb.AppendLine("macro " + m.UID + " " + m.Macro.Name.sText + " " + m.Macro.Command + " " + m.Macro.HelpString.sText + " " + m.Macro.sSmallImage);
+                    sb.AppendLine("macro " + m.UID + " " + m.Macro.Name.sText + " " + m.Macro.Command + " " + m.Macro.HelpString.sText + " " + m.Macro.CLICommand.sText + " " + m.Macro.sSmallImage);
             foreach (ZwQuickAccessToolbar q in file.m_QAT.qat)
                 sb.AppendLine("qat " + q.UID + " " + q.Name.sText + " " + string.Join(",", q.Items.Select(i => i is ZwQuickAccessToolbarStandardItem2 ? ((ZwQuickAccessToolbarStandardItem2)i).element.Attrs["Id"] : i.Id)));
             foreach (ZwRibbonTabSource t in file.m_Tabs)
@@ -62,15 +62,15 @@ namespace GarreBex.Tests
 
             Assert.Equal(
                 "config Drafting my=False\r\nconfig Classic my=True\r\n" +
-                "workspace WS_0001 Drafting default=true qat=QAT_0001 tabs=TAB_HOME(PNL_DRAW,PNL_MODIFY)\r\n" +
+                "workspace WS_0001 Drafting default=true qat=QAT_0001 tabs=TAB_HOME(PNL_DRAW:0,PNL_MODIFY:1)\r\n" +
                 "workspace WS_0002 Classic default=false qat=QAT_0001 tabs=\r\n" +
-                "macro ID_Line Line ^C^C_line Creates straight line segments RCDATA_16_LINE\r\n" +
-                "macro ID_Circle Circle ^C^C_circle Creates a circle RCDATA_16_CIRCLE\r\n" +
+                "macro ID_Line Line ^C^C_line Creates straight line segments LINE RCDATA_16_LINE\r\n" +
+                "macro ID_Circle Circle ^C^C_circle Creates a circle  RCDATA_16_CIRCLE\r\n" +
                 "qat QAT_0001 Quick Access Toolbar 1 ID_QTUndo,ID_QTRedo,AcRibbonSeparator,ID_Line\r\n" +
                 "tab TAB_HOME Home PNL_DRAW,PNL_MODIFY\r\n" +
                 "tab RibbonConTab_TableCell Table Cell PNL_MODIFY\r\n" +
                 "panel PNL_DRAW Draw row1=RibbonRow:[RibbonRow:ROW_0001[RibbonCommandButton:BTN_0001=Line RibbonCommandButton:BTN_0002=Circle] RibbonRow:ROW_0005[RibbonCommandButton:BTN_0005=Circle]] row2=RibbonRow:[RibbonRow:ROW_0002[RibbonCommandButton:BTN_0003=Line]]\r\n" +
-                "panel PNL_MODIFY Modify row1=RibbonRow:[RibbonRow:ROW_0003[RibbonRowPanel:RRP_0001[RibbonRow:ROW_0004[RibbonCommandButton:BTN_0004=Circle]] RibbonSeparator:SEP_0001]] row2=\r\n" +
+                "panel PNL_MODIFY Modify row1=RibbonRow:[RibbonRow:ROW_0003[RibbonRowPanel:RRP_0001[RibbonRow:ROW_0004[RibbonCommandButton:BTN_0004=Circle]] RibbonSeparator:SEP_0001 RibbonDataBoundDropDown:DDB_0001]] row2=\r\n" +
                 "context AcTableCellSelected RibbonConTab_TableCell\r\n",
                 Describe(file).Replace(Environment.NewLine, "\r\n"));
         }
