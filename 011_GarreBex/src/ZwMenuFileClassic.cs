@@ -136,7 +136,7 @@ namespace GarreBex
                 return bRes;
             }
 
-            m_stream = File.Open(m_sFile, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite);
+            m_stream = File.Open(m_sFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite);
             m_read = new StreamReader(m_stream);
 
             string sLine = m_read.ReadLine();
@@ -210,7 +210,7 @@ namespace GarreBex
             m_stackMenu.Push(m3);
 
             sLine = rd.ReadLine();
-            while (!rd.EndOfStream)
+            while (sLine != null)
             {
                 if (sLine.Contains("***"))
                 {
@@ -276,7 +276,7 @@ namespace GarreBex
         {
             string line = s3Star;
             char[] delimiters = new char[] { '[' };
-            while (!rd.EndOfStream)
+            while (line != null)
             {
                 ClassicMenu m3 = new ClassicMenu();
                 m3.eType = EnumMenuControlType.EnumHelpString;
@@ -290,6 +290,11 @@ namespace GarreBex
                     break;
                 }
                 string[] strArr = line.Split(delimiters);
+                if (strArr.Length < 2)
+                {
+                    line = rd.ReadLine();
+                    continue;
+                }
                 m3.sID = strArr[0].Trim();
                 m3.sHelpString = strArr[1].Replace("]", "").Trim();
 
@@ -298,7 +303,7 @@ namespace GarreBex
                 m_stackMenu.Peek().SubMenus.Add(m3);
             }
 
-            return line;
+            return line ?? string.Empty;
         }
         /// <summary>
         /// 快捷键映射
@@ -310,7 +315,7 @@ namespace GarreBex
         {
             string line = s3Star;
 
-            while (!rd.EndOfStream)
+            while (line != null)
             {
                 if (string.IsNullOrEmpty(line))
                 {
@@ -343,7 +348,7 @@ namespace GarreBex
                 }
                 line = rd.ReadLine();
             }
-            return line;
+            return line ?? string.Empty;
         }
 
         /// <summary>
@@ -471,7 +476,7 @@ namespace GarreBex
             }
             m_stackMenu.Pop();
 
-            if (m_stackMenu.Peek() != null)
+            if (m_stackMenu.Count > 0)
             {
                 m_stackMenu.Peek().SubMenus.Add(m3);
             }

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using GarreBex;
 using Xunit;
@@ -34,6 +35,30 @@ namespace GarreBex.Tests
                     : ((ZwPopMenuItem)i).IsSeparator == "true" ? "-" : ((ZwPopMenuItem)i).MenuItem.MacroRef.MenuMacroID));
             Assert.Equal(new[] { "ID_Dxf", "ID_Wmf" },
                 pops.Single(p => p.UID == "ID_MnExport").MenuItems.Select(i => ((ZwPopMenuItem)i).MenuItem.MacroRef.MenuMacroID));
+        }
+
+        [Fact]
+        public void MnuLoadSkipsStrayLinesAndKeepsTheLastLineOfTheFile()
+        {
+            // a second menu in one pop section, a comment among the help strings, no blank line at the end
+            string path = Path.Combine(Path.GetDirectoryName(CuiFileTests.CopySample("Sample.mnu", "Unused")), "Stray.mnu");
+            File.WriteAllText(path, "***POP1\r\n**FILE\r\nID_New [&New]^C^C_new\r\n**EDIT\r\nID_Undo [&Undo]^C^C_u\r\n\r\n"
+                + "***HELPSTRINGS\r\n// help of the file menu\r\nID_NEW [Creates a new drawing]\r\n");
+            ZwMnuFile mnu = new ZwMnuFile();
+
+            Assert.True(mnu.Load(path));
+
+            Assert.Equal(new[] { "ID_New ^C^C_new Creates a new drawing" },
+                mnu.GetAllMacro().Select(m => m.UID + " " + m.Macro.Command + " " + m.Macro.HelpString.sText));
+        }
+
+        [Fact]
+        public void MnuLoadOfAMissingFileCreatesNone()
+        {
+            string path = Path.Combine(Path.GetDirectoryName(CuiFileTests.CopySample("Sample.mnu", "Unused")), "Missing.mnu");
+
+            Assert.ThrowsAny<IOException>(() => new ZwMnuFile().Load(path));
+            Assert.False(File.Exists(path));
         }
     }
 }
