@@ -314,9 +314,9 @@ namespace GarreBex
                         {
                             if (ZwDocNet.IsObjectSelected())
                             {
-                                ObjectId[] ids = ZwDocNet.ImpliedSelection.GetObjectIds();
-
                                 ZwDocNet.RemoveObjectsOnLockedLayer(tr);
+
+                                ObjectId[] ids = ZwDocNet.ImpliedSelection.GetObjectIds();
 
                                 foreach (ObjectId id in ids)
                                 {
