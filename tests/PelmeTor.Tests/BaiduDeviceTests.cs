@@ -98,6 +98,12 @@ namespace PelmeTor.Tests
             Assert.Equal("written by the device", File.ReadAllText(Path.Combine(m_remote, "new", "n.txt")));
             Assert.Equal("written by the device", ReadAll(device.GetFile("new/n.txt")));
 
+            // a file listed from the service is overwritten too
+            IFile listed = device.GetFile("a.txt");
+            listed.OpenForWrite().Write(text, 0, text.Length);
+            listed.Close();
+            Assert.Equal("written by the device", File.ReadAllText(Path.Combine(m_remote, "a.txt")));
+
             m_service.Quota = Directory.GetFiles(m_service.Root, "*", SearchOption.AllDirectories).Sum(f => new FileInfo(f).Length) + 3;
             IFile tooBig = device.CreateFile("big.txt");
             tooBig.OpenForWrite().Write(text, 0, text.Length);

@@ -18,6 +18,8 @@ namespace PelmeTor
 
         public JsonObject Data { get; set; }
 
+        private bool m_bOpenForWrite;
+
         DeviceConfigContract Proxy 
         { 
             get 
@@ -99,6 +101,7 @@ namespace PelmeTor
         protected override Stream SubOpenForRead()
         {
             m_curStream = SubOpenForWrite();
+            m_bOpenForWrite = false;
             try
             {
                 byte[] content = Proxy.Api.FilesOperations.DownloadAsync(AbsolutePathWithName).Result;
@@ -117,6 +120,7 @@ namespace PelmeTor
 
         protected override Stream SubOpenForWrite()
         {
+            m_bOpenForWrite = true;
             return DeviceHelper.GetTempStream();
         }
 
@@ -137,7 +141,7 @@ namespace PelmeTor
                 {
                     if (m_curStream == null || m_curStream.Length <= 0 || !m_curStream.CanRead) return;
 
-                    if (Data != null) return;
+                    if (Data != null && !m_bOpenForWrite) return;
 
                     if (m_curStream.CanSeek)
                         m_curStream.Seek(0, SeekOrigin.Begin);
