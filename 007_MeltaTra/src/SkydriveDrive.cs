@@ -678,7 +678,7 @@ namespace MeltaTra
                     return GetSkydriveTree(rootEdEntry);
                 }, rootEdEntry.scanCts.Token);
 
-            canceller.Token.Register(() =>
+            CancellationTokenRegistration rootRegistration = canceller.Token.Register(() =>
                 {
                     if (rootEdEntry != null)
                     {
@@ -687,15 +687,17 @@ namespace MeltaTra
                 });
 
             CheckDelta(DateTime.Now, millisecondsTimeout, _tree.FindDirectory(null), rootEdEntry);
+            rootRegistration.Dispose();
             rootEdEntry = null;
         }
 
         private List<Task> GetSkydriveTree(EntryData entryData)
         {
+            CancellationTokenRegistration cancelRegistration = default(CancellationTokenRegistration);
             try
             {
                 //cancel the sub task while canceller.
-                canceller.Token.Register(
+                cancelRegistration = canceller.Token.Register(
                     () =>
                     {
                         if (entryData != null)
@@ -736,6 +738,10 @@ namespace MeltaTra
             {
                 TraceException(ex);
                 throw;
+            }
+            finally
+            {
+                cancelRegistration.Dispose();
             }
         }
 
@@ -1051,7 +1057,7 @@ namespace MeltaTra
             try
             {
                 busyExceptionHandle.WaitResource();
-                m_proxy.ApiClient.DeleteAsync(getSDId(path));
+                m_proxy.ApiClient.DeleteAsync(getSDId(path)).Wait();
             }
             catch (Exception ex)
             {
@@ -1381,7 +1387,7 @@ namespace MeltaTra
                     sdFile.FileEntryData.m_entry.id != null)
                 {
                     busyExceptionHandle.WaitResource();
-                    m_proxy.ApiClient.DeleteAsync(sdFile.FileEntryData.m_entry.id);
+                    m_proxy.ApiClient.DeleteAsync(sdFile.FileEntryData.m_entry.id).Wait();
                 }
             }
             catch (System.Exception ex)

@@ -158,6 +158,18 @@ namespace MeltaTra.Tests
         }
 
         [Fact]
+        public void Delete_FailingOnTheService_IsThrown_AndTheFolderStays()
+        {
+            SkydriveDrive device = Connected();
+            File.Delete(Path.Combine(m_remote, "a.txt"));
+            Directory.Delete(Path.Combine(m_remote, "sub"), true);
+
+            Assert.ThrowsAny<Exception>(() => device.DeleteDirectory("sub"));
+            Assert.NotNull(device.RootDirectory.GetSubNode("sub"));
+            Assert.ThrowsAny<Exception>(() => device.DeleteFile("a.txt"));
+        }
+
+        [Fact]
         public void Pulse_ServiceSideChanges_ArriveAsEvents()
         {
             SkydriveDrive device = Connected();
